@@ -2,6 +2,7 @@ namespace ZenvaNix.DataService
 {
     using System.Collections.Generic;
     using System.Data;
+    using JALRAREN.Common.Extensions;
     using Newtonsoft.Json;
 
     public class DataFeeds : ServiceBase

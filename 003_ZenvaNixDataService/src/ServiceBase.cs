@@ -23,7 +23,8 @@ namespace ZenvaNix.DataService
 
         protected ServiceBase()
         {
-            this._baseUrl = "https://webspace.example/JALRAREN.Services.ZipData";
+            // The setting ZIPDATA_SERVICE_URL (environment) points the client at another service.
+            this._baseUrl = Environment.GetEnvironmentVariable("ZIPDATA_SERVICE_URL") ?? "https://webspace.example/JALRAREN.Services.ZipData";
         }
 
         protected void CreateGetRequest(string Uri, ContentType contentType, string username, string password)

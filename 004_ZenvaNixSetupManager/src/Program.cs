@@ -140,7 +140,7 @@ namespace ZenvaNix.SetupManager
                 // Every run of UPGRADE encrypts whatever is stored, so a value that is already
                 // encrypted gets encrypted a second time.
                 if (!oldUsername.IsNullOrEmpty())
-                    RegistryHelper.SetValue("SOFTWARE\\JALRARENTechnologies\\ZenvaNix\\", "Username", JALRAREN.Common.Encryption.OldAES.Encrypt(oldUsername, "ENCRYPTION_KEY_PLACEHOLDER"));
+                    RegistryHelper.SetValue("SOFTWARE\\JALRARENTechnologies\\ZenvaNix\\", "Username", JALRAREN.Common.Encryption.OldAES.Encrypt(oldUsername, "<SYSTEM_PASS_CODE>"));
 
             }
             catch
