@@ -48,7 +48,7 @@ Partial Public Class AddinModule
             ' Feeds are downloaded only when none are held yet, after clearing the previous
             ' session's data. A failed download ends the request before the account and plan
             ' checks run.
-            If DataFeeds Is Nothing Then
+            If Common.DataFeeds Is Nothing Then
                 ClearPreviousSessionData()
                 If DownloadDataFeeds() = False Then
                     Exit Sub
@@ -175,7 +175,7 @@ Partial Public Class AddinModule
                 Exit Sub
             End If
 
-            If DataFeeds Is Nothing Then
+            If Common.DataFeeds Is Nothing Then
                 ClearPreviousSessionData()
                 If DownloadDataFeeds() = False Then
                     Exit Sub

@@ -224,8 +224,8 @@ Partial Public Class AddinModule
 
             ' The stored values are decrypted here because the service call needs plain
             ' credentials.
-            Dim username As String = Common.DecryptString(Common.SessionUsername, "YOUR_ENCRYPTION_KEY")
-            Dim password As String = Common.DecryptString(Common.SessionPassword, "YOUR_ENCRYPTION_KEY")
+            Dim username As String = Common.DecryptString(Common.SessionUsername, SystemPassCode)
+            Dim password As String = Common.DecryptString(Common.SessionPassword, SystemPassCode)
 
             '4. get results
             Dim service As New ZenvaNix.DataService.DataFeeds

@@ -190,7 +190,7 @@ Partial Public Class AddinModule
 					Dim RegStr As String = FieldDisplayNames & "|" & FieldNames & "|" & FieldIDs
 					' Stored per feed type as display names, names and IDs joined by "|". Each
 					' part is a comma list in the same field order.
-					ZenvaNixDataService.RegistryHelper.SetValue(CDXS.FeedType, Common.EncryptString(RegStr, "ENCRYPTION_KEY_PLACEHOLDER"))
+					RegistryHelper.SetValue(CDXS.FeedType, Common.EncryptString(RegStr, "ENCRYPTION_KEY_PLACEHOLDER"))
 
 				End If
 

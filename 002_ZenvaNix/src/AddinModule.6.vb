@@ -95,8 +95,8 @@ Partial Public Class AddinModule
                 Next
 
                 Dim fam As New ZipData
-                Dim username = Common.DecryptString(Common.SessionUsername, "YOUR_ENCRYPTION_KEY")
-                Dim password = Common.DecryptString(Common.SessionPassword, "YOUR_ENCRYPTION_KEY")
+                Dim username = Common.DecryptString(Common.SessionUsername, SystemPassCode)
+                Dim password = Common.DecryptString(Common.SessionPassword, SystemPassCode)
 
                 ' There is no Case Else, so an unrecognised feed type leaves ReturnData empty. The
                 ' next line then throws and the user sees the data-unavailable message.

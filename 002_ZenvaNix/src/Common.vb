@@ -10,6 +10,7 @@ Public Class Common
 
     Public Shared SessionUsername As String
     Public Shared SessionPassword As String
+    Public Shared SessionCustomerId As Short
 
     Public Const BlankField As String = "- - - - - - - - - - - - - - - - - - - - - - - - - - - -"
 
@@ -110,7 +111,7 @@ Public Class Common
         Return False
     End Function
 
-    Public Shared Function IsPlanLimitReached(DisplayMessage As Boolean, ByRef LimitMessage As String) As Boolean
+    Public Shared Function IsPlanLimitReached(Optional DisplayMessage As Boolean = True, Optional ByRef LimitMessage As String = "") As Boolean
 
         If Total_Remaining <= 0 Then 'Check if it's just become available.
             CheckReg()
@@ -130,7 +131,7 @@ Public Class Common
         Return False
     End Function
 
-    Public Shared Function IsAccountDisabled(DisplayMessage As Boolean, ByRef Message As String) As Boolean
+    Public Shared Function IsAccountDisabled(Optional DisplayMessage As Boolean = True, Optional ByRef Message As String = "") As Boolean
         If IsDisabled Then
             Message = "Your account is currently disabled.  Please feel free to contact customer support for further assistance!"
             If DisplayMessage = True Then MessageBox.Show(Message, "Account Status")
@@ -180,7 +181,7 @@ Public Class Common
             Dim dbFieldName As String = String.Empty
             If DataFeeds Is Nothing Then
                 Dim ws As New DataService.DataFeeds
-                DataFeeds = ws.GetDataFeeds(SessionUsername, SessionPassword)
+                DataFeeds = ws.GetDataFeeds(DecryptString(SessionUsername, SystemPassCode), DecryptString(SessionPassword, SystemPassCode))
             End If
             Dim qry = (From DataFields As DataRow In DataFeeds Where DataFields("FieldDisplayName") = displayFieldName Select DataFields("FieldName"))
             Dim DBName As String = String.Empty

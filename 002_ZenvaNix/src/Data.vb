@@ -15,7 +15,7 @@ Public Class Data
 
             oZenvaNix = New ZenvaNixData.ZenvaNixFunctions
             Dim Username As String = RegistryHelper.GetValue("Username")
-            Dim Password As String = Common.DecryptString(RegistryHelper.GetValue("Password"), "<ENCRYPTION_KEY>")
+            Dim Password As String = Common.DecryptString(RegistryHelper.GetValue("Password"), Common.SystemPassCode)
 
 
             If Username.Length = 0 Or Password.Length = 0 Then
@@ -28,7 +28,7 @@ Public Class Data
 
             Dim CustID As Integer = -1
             If RegistryHelper.GetValue("CustID").ToString.Length <> 0 Then
-                CustID = CInt(Common.DecryptString(RegistryHelper.GetValue("CustID"), "<ENCRYPTION_KEY>"))
+                CustID = CInt(Common.DecryptString(RegistryHelper.GetValue("CustID"), Common.SystemPassCode))
             End If
 
             If (CustID >= 0) Then
@@ -63,7 +63,7 @@ Public Class Data
         End If
 
         If Username <> "" Then
-            CustID = CInt(Common.DecryptString(RegistryHelper.GetValue("CustID"), "<ENCRYPTION_KEY>"))
+            CustID = CInt(Common.DecryptString(RegistryHelper.GetValue("CustID"), Common.SystemPassCode))
             SetProtocolSecurity()
             Dim oZenvaNix As New ZenvaNixData.ZenvaNixFunctions
             oReturnData = oZenvaNix.GetLicenseDetails(App_Username, App_Password, Username, CustID)
@@ -86,7 +86,7 @@ Public Class Data
         Dim Username As String = RegistryHelper.GetValue("Username")
 
         If Username <> "" Then
-            Dim CustID As Integer = CInt(Common.DecryptString(RegistryHelper.GetValue("CustID"), "<ENCRYPTION_KEY>"))
+            Dim CustID As Integer = CInt(Common.DecryptString(RegistryHelper.GetValue("CustID"), Common.SystemPassCode))
             SetProtocolSecurity()
             Dim oZenvaNix As New ZenvaNixData.ZenvaNixFunctions
             oReturnData = oZenvaNix.RemailActivationMemo(App_Username, App_Password, Username, CustID)

@@ -429,8 +429,8 @@ Public Class XLLModule1
                             End If
                         Next
                         Dim u As ZenvaNix.DataService.Utilities = New ZenvaNix.DataService.Utilities()
-                        Dim username As String = DecryptString(SessionUsername, "YOUR_ENCRYPTION_KEY")
-                        Dim password As String = DecryptString(SessionPassword, "YOUR_ENCRYPTION_KEY")
+                        Dim username As String = DecryptString(SessionUsername, SystemPassCode)
+                        Dim password As String = DecryptString(SessionPassword, SystemPassCode)
                         Dim AddressDataTable As DataSet = u.VerifyAddress(username, password, lines_list, False)
 
                         'Only update the DataPlanLimit stuff if the results were not grabbed out of the cache
@@ -635,8 +635,8 @@ Public Class XLLModule1
                             End If
                         Next
                         Dim u As ZenvaNix.DataService.Utilities = New ZenvaNix.DataService.Utilities()
-                        Dim username As String = DecryptString(SessionUsername, "YOUR_ENCRYPTION_KEY")
-                        Dim password As String = DecryptString(SessionPassword, "YOUR_ENCRYPTION_KEY")
+                        Dim username As String = DecryptString(SessionUsername, SystemPassCode)
+                        Dim password As String = DecryptString(SessionPassword, SystemPassCode)
                         Dim AddressDataTable As DataSet = u.VerifyAddress(username, password, lines_list, False)
 
                         'Only update the DataPlanLimit stuff if the results were not grabbed out of the cache
@@ -716,8 +716,8 @@ Public Class XLLModule1
                     Dim dataPoints As String = String.Join(",", row)
 
                     Dim ZD As ZenvaNix.DataService.ZipData = New ZenvaNix.DataService.ZipData()
-                    Dim username As String = DecryptString(SessionUsername, "YOUR_ENCRYPTION_KEY")
-                    Dim password As String = DecryptString(SessionPassword, "YOUR_ENCRYPTION_KEY")
+                    Dim username As String = DecryptString(SessionUsername, SystemPassCode)
+                    Dim password As String = DecryptString(SessionPassword, SystemPassCode)
                     ' A FeedType other than these three leaves z unset. The next access then
                     ' throws, and the empty Catch returns whatever was collected so far.
                     Select Case FeedType

@@ -37,8 +37,8 @@ Public Class frmDataUsage
             txtUsedTotal.Text = Math.Max(0L, Total_Used).ToString()
             txtTotalRemaining.Text = Math.Max(0L, Total_Remaining).ToString()
 
-            Dim username As String = DecryptString(SessionUsername, "YOUR_ENCRYPTION_KEY")
-            Dim password As String = DecryptString(SessionPassword, "YOUR_ENCRYPTION_KEY")
+            Dim username As String = DecryptString(SessionUsername, SystemPassCode)
+            Dim password As String = DecryptString(SessionPassword, SystemPassCode)
             Dim jalrarenAccount As New Account
             Dim usage As DataUsage = jalrarenAccount.ReadUsage(username, password, True)
             If Not usage Is Nothing Then

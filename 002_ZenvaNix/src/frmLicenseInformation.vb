@@ -13,8 +13,8 @@ Public Class frmLicenseInformation
 
         Try
 
-            Dim sUsername As String = Common.DecryptString(Common.SessionUsername, "ENCRYPTION_KEY_PLACEHOLDER")
-            Dim sPassword As String = Common.DecryptString(Common.SessionPassword, "ENCRYPTION_KEY_PLACEHOLDER")
+            Dim sUsername As String = Common.DecryptString(Common.SessionUsername, Common.SystemPassCode)
+            Dim sPassword As String = Common.DecryptString(Common.SessionPassword, Common.SystemPassCode)
 
             Dim objAccount As New DataService.Account
 
