@@ -770,7 +770,7 @@ Public Class XLLModule1
         ''' <summary>
         ''' Maps a field name, matched in lower case, to a column of one verification result row.
         ''' </summary>
-        Private Shared Function GetAddressField(ByVal RequestedField As String, ByVal dr As System.Data.DataRow) As String
+        Friend Shared Function GetAddressField(ByVal RequestedField As String, ByVal dr As System.Data.DataRow) As String
             Try
                 Dim dataRequested As String
 

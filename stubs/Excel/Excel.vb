@@ -545,6 +545,12 @@ Namespace Microsoft.Office.Interop.Excel
             End Get
         End Property
 
+        Public ReadOnly Property Worksheet As Worksheet
+            Get
+                Return Sheet
+            End Get
+        End Property
+
         Public ReadOnly Property Rows As Range
             Get
                 Return New Range(Sheet, Top, Left, Bottom, Right) With {._countBy = 1}

@@ -201,11 +201,6 @@ Public Class DataRequestTests
         Assert.Equal("=JALRARENData(""JALRARENZip4Data"",""Street Name"",A2)", IO.File.ReadAllLines(Book)(2))
     End Sub
 
-    Private Shared Function Udf(name As String, ParamArray args() As Object) As Object
-        Dim container = GetType(XLLModule1).GetNestedType("XLLContainer", BindingFlags.NonPublic)
-        Return container.GetMethod(name, BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Nothing, args)
-    End Function
-
     <Fact>
     Public Sub A12_JALRARENData_BehindTheCheck_MapsTheFieldAndFetchesSinglePointsAndRanges()
         Start("ZIP")

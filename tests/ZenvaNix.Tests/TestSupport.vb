@@ -107,6 +107,14 @@ Public MustInherit Class HostTest
         target.GetType().GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(target, value)
     End Sub
 
+    ''' <summary>
+    ''' Calls a function of XLLModule1's XLLContainer, where the worksheet functions and their helpers are.
+    ''' </summary>
+    Protected Shared Function Udf(name As String, ParamArray args() As Object) As Object
+        Dim container = GetType(XLLModule1).GetNestedType("XLLContainer", BindingFlags.NonPublic)
+        Return container.GetMethod(name, BindingFlags.Static Or BindingFlags.NonPublic Or BindingFlags.Public).Invoke(Nothing, args)
+    End Function
+
     Protected Shared Function CallPrivate(target As Object, name As String, ParamArray args() As Object) As Object
         Return target.GetType().GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(target, args)
     End Function
