@@ -5,6 +5,10 @@
 // in for a licence server, refuses every licence.
 //   mono ZipDataService.exe PORT [DATAFILE]
 // Point the client at it with ZIPDATA_SERVICE_URL=http://127.0.0.1:PORT/JALRAREN.Services.ZipData
+// It also answers the SOAP calls of the registration service (ZenvaNixFunctions, at
+// ZENVANIXDATA_SERVICE_URL=http://127.0.0.1:PORT/ZenvaNixData/ZenvaNixFunctions.asmx): as a
+// licence server it refuses every registration and licence ("Not Registered"); as a sign-up
+// service it records each demo request and answers from what it holds.
 namespace ZipDataService
 {
     using System;
@@ -13,6 +17,7 @@ namespace ZipDataService
     using System.Linq;
     using System.Net;
     using System.Text;
+    using System.Xml.Linq;
     using JALRAREN.Data.Entities.ZipData;
     using Newtonsoft.Json;
 
@@ -75,6 +80,12 @@ namespace ZipDataService
         private static void Answer(HttpListenerContext context)
         {
             var path = context.Request.Url.AbsolutePath.ToLowerInvariant();
+            if (path.EndsWith(".asmx"))
+            {
+                Registration.Answer(context);
+                return;
+            }
+
             var account = Authenticate(context.Request.Headers["Authorization"]);
             if (account == null)
             {
@@ -187,7 +198,7 @@ namespace ZipDataService
             };
         }
 
-        private static void Write(HttpListenerResponse response, int status, string body)
+        public static void Write(HttpListenerResponse response, int status, string body)
         {
             var bytes = Encoding.UTF8.GetBytes(body);
             response.StatusCode = status;
@@ -195,6 +206,82 @@ namespace ZipDataService
             response.ContentLength64 = bytes.Length;
             response.OutputStream.Write(bytes, 0, bytes.Length);
             response.Close();
+        }
+    }
+
+    /// <summary>
+    /// The registration service's SOAP calls. Each demo request is recorded with the customer id
+    /// and password it was given; an e-mail already held is refused with ReasonID 1.
+    /// </summary>
+    public static class Registration
+    {
+        private static readonly XNamespace Soap = "http://schemas.xmlsoap.org/soap/envelope/";
+        private static readonly XNamespace Service = "http://jalraren.example/ZenvaNixData/";
+        private static readonly List<XElement> Customers = new List<XElement>();
+
+        public static void Answer(HttpListenerContext context)
+        {
+            XElement call;
+            using (var reader = new StreamReader(context.Request.InputStream))
+            {
+                call = XDocument.Parse(reader.ReadToEnd()).Root.Element(Soap + "Body").Elements().First();
+            }
+            Func<string, string> arg = name => (string)call.Element(Service + name) ?? string.Empty;
+            var method = call.Name.LocalName;
+            Console.WriteLine("{0} {1}", method, string.Join(" ", call.Elements().Select(e => e.Name.LocalName + "=" + e.Value)));
+
+            XElement result;
+            switch (method)
+            {
+                case "CheckRegistration":
+                case "CheckRegistrationByID":
+                    result = Result(method, "Response", "Failed", "Reason", "Not Registered", "Password", "", "CustID", "0", "IsTrialPeriod", "false", "IsDisabled", "false");
+                    break;
+                case "GetLicenseDetails":
+                    result = Result(method, "Response", "Failed", "AccountStatus", "Not Registered");
+                    break;
+                case "SubmitDemoRequestData":
+                    var request = call.Element(Service + "RequestData");
+                    var email = (string)request.Element(Service + "Email") ?? string.Empty;
+                    var held = Customers.FirstOrDefault(c => string.Equals((string)c.Attribute("Email"), email, StringComparison.OrdinalIgnoreCase));
+                    if (held != null)
+                    {
+                        result = Result(method, "Response", "false", "ReasonID", "1", "Reason", "A demo account already exists for " + email, "CustID", (string)held.Attribute("CustID"), "Password", "");
+                        break;
+                    }
+                    held = new XElement("Customer", new XAttribute("Email", email), new XAttribute("CustID", 1001 + Customers.Count),
+                        new XAttribute("Password", Guid.NewGuid().ToString("N").Substring(0, 10)), request.Elements().Select(e => new XAttribute(e.Name.LocalName, e.Value)).Where(a => a.Name != "Email"));
+                    Customers.Add(held);
+                    result = Result(method, "Response", "true", "ReasonID", "0", "Reason", "", "CustID", (string)held.Attribute("CustID"), "Password", (string)held.Attribute("Password"));
+                    break;
+                case "RemailActivationMemo":
+                    var customer = Customers.FirstOrDefault(c => (string)c.Attribute("CustID") == arg("CustID"));
+                    result = customer != null
+                        ? Result(method, "Response", "true", "ReasonID", "0", "Reason", "The activation e-mail was sent again to " + (string)customer.Attribute("Email"), "CustID", arg("CustID"), "Password", "")
+                        : Result(method, "Response", "false", "ReasonID", "4", "Reason", "No customer " + arg("CustID"), "CustID", arg("CustID"), "Password", "");
+                    break;
+                default:
+                    Program.Write(context.Response, 500, "Unknown method " + method);
+                    return;
+            }
+
+            var envelope = new XDocument(new XElement(Soap + "Envelope", new XAttribute(XNamespace.Xmlns + "soap", Soap),
+                new XElement(Soap + "Body", new XElement(Service + (method + "Response"), result))));
+            context.Response.ContentType = "text/xml; charset=utf-8";
+            var bytes = Encoding.UTF8.GetBytes(envelope.Declaration + envelope.ToString(SaveOptions.DisableFormatting));
+            context.Response.ContentLength64 = bytes.Length;
+            context.Response.OutputStream.Write(bytes, 0, bytes.Length);
+            context.Response.Close();
+        }
+
+        private static XElement Result(string method, params string[] members)
+        {
+            var result = new XElement(Service + (method + "Result"));
+            for (var i = 0; i < members.Length; i += 2)
+            {
+                result.Add(new XElement(Service + members[i], members[i + 1]));
+            }
+            return result;
         }
     }
 }

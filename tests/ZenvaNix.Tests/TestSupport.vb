@@ -9,7 +9,7 @@ Imports Microsoft.Win32
 
 ''' <summary>
 ''' Starts the ZipData service stand-in on a free port of 127.0.0.1 and points the data service
-''' client at it (ZIPDATA_SERVICE_URL).
+''' client and the registration service proxy at it (ZIPDATA_SERVICE_URL, ZENVANIXDATA_SERVICE_URL).
 ''' </summary>
 Public NotInheritable Class ServiceFixture
     Implements IDisposable
@@ -25,6 +25,7 @@ Public NotInheritable Class ServiceFixture
         _service = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1}", exe, port)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         _service.StandardOutput.ReadLine()
         Environment.SetEnvironmentVariable("ZIPDATA_SERVICE_URL", String.Format("http://127.0.0.1:{0}/JALRAREN.Services.ZipData", port))
+        Environment.SetEnvironmentVariable("ZENVANIXDATA_SERVICE_URL", String.Format("http://127.0.0.1:{0}/ZenvaNixData/ZenvaNixFunctions.asmx", port))
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

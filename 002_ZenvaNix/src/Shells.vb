@@ -1,5 +1,0 @@
-Public Class frmRegistration
-    Inherits Form
-    Public Sub New(ByVal x As Boolean)
-    End Sub
-End Class
