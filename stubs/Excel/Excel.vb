@@ -181,14 +181,21 @@ Namespace Microsoft.Office.Interop.Excel
 
         Default Public ReadOnly Property Item(Index As Object) As Workbook
             Get
-                If TypeOf Index Is String Then
-                    Dim found = _items.FirstOrDefault(Function(w) String.Equals(w.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                    If found Is Nothing Then Throw New ArgumentException("Subscript out of range: no open workbook " & CStr(Index))
-                    Return found
-                End If
-                Return _items(CInt(Index) - 1)
+                Return Lookup(_items, Index, Function(w) w.Name)
             End Get
         End Property
+
+        ''' <summary>
+        ''' An item by its name (any case) or its 1-based position, as Excel's collections find them.
+        ''' </summary>
+        Friend Shared Function Lookup(Of T)(items As List(Of T), index As Object, name As Func(Of T, String)) As T
+            If TypeOf index Is String Then
+                Dim found = items.FirstOrDefault(Function(item) String.Equals(name(item), CStr(index), StringComparison.OrdinalIgnoreCase))
+                If found Is Nothing Then Throw New ArgumentException("Subscript out of range: " & CStr(index))
+                Return found
+            End If
+            Return items(CInt(index) - 1)
+        End Function
 
         Public Function Add() As Workbook
             _created += 1
@@ -334,12 +341,7 @@ Namespace Microsoft.Office.Interop.Excel
 
         Default Public ReadOnly Property Item(Index As Object) As Object
             Get
-                If TypeOf Index Is String Then
-                    Dim found = _items.FirstOrDefault(Function(s) String.Equals(s.Name, CStr(Index), StringComparison.OrdinalIgnoreCase))
-                    If found Is Nothing Then Throw New ArgumentException("Subscript out of range: no sheet " & CStr(Index))
-                    Return found
-                End If
-                Return _items(CInt(Index) - 1)
+                Return Workbooks.Lookup(_items, Index, Function(sheet) sheet.Name)
             End Get
         End Property
 

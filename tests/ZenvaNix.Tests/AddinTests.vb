@@ -51,42 +51,6 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub A5_UndoAndRedo_RestoreTheSnapshotsTakenAroundAnAction()
-        Start("ZIP", "07869-4212")
-        SetMember(Addin, "UseUndoAndRedoFeature", True)
-        Host.Perform("A2")
-        Dim storage = AppDomain.CurrentDomain.BaseDirectory
-        Dim book = Host.Application.ActiveWorkbook
-        book.SaveAs(storage & book.Name)
-        Dim undo = CType(Member(Addin, "UndoActions"), Hashtable)
-
-        ' Behind the licence check, as the ZenvaNix button does: a snapshot before the fill ...
-        undo(book.Name) = New UndoActionData With {.WorkbookName = book.Name, .WorksheetName = "Sheet1", .LastIdentifierLoc = "$A$2", .TotalActions = 1, .CurrentActionNumber = 1}
-        CallPrivate(Addin, "SaveUndo", book.Name, "Sheet1", 1, "$A$2")
-        Host.Application.Range("B2").Value = "MOUNT PLEASANT"
-        ' ... and, as LoadData ends, one after it.
-        undo(book.Name) = New UndoActionData With {.WorkbookName = book.Name, .WorksheetName = "Sheet1", .LastIdentifierLoc = "$A$2", .TotalActions = 2, .CurrentActionNumber = 2}
-        CallPrivate(Addin, "SaveUndo", book.Name, "Sheet1", 2, "$A$2")
-
-        Assert.Empty(Dialogs.Drive(Sub() Host.Perform("cmbtnUndo")))
-        Assert.Equal("", Cell("B2"))
-        Assert.Equal("07869-4212", Cell("A2"))
-        Assert.True(Control("rbbRedo").Visible)
-
-        Host.Perform("rbbRedo")
-        Assert.Equal("MOUNT PLEASANT", Cell("B2"))
-        Assert.False(Control("cmbtnRedo").Visible)
-        Assert.True(Control("cmbtnUndo").Visible)
-
-        Host.Perform("rbbUndo")
-        Host.Perform("rbbUndo")
-        Assert.Equal("", Cell("B2"))
-        Assert.False(Control("rbbUndo").Visible)
-        Assert.Equal(book.Name, Host.Application.ActiveWorkbook.Name)
-        Assert.Equal(1, Host.Application.Workbooks.Count)
-    End Sub
-
-    <Fact>
     Public Sub A6_WebsiteAndHelp_HandTheVendorsPagesToTheShell()
         Start("ZIP")
 

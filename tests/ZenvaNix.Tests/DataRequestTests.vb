@@ -2,7 +2,7 @@ Imports System.Reflection
 Imports Excel = Microsoft.Office.Interop.Excel
 
 ''' <summary>
-''' The data request (ZenvaNix button: frmZenvaNix, Master, LoadData), Insert ZenvaNix Data
+''' The data request (ZenvaNix button: frmZenvaNix, Master, LoadData) with its undo and redo, Insert ZenvaNix Data
 ''' (frmInsertCFData) and the worksheet function JALRARENData. From the ribbon or a formula they
 ''' stop at the licence check; the tests begin behind it.
 ''' </summary>
@@ -79,6 +79,46 @@ Public Class DataRequestTests
                           End Sub)
             Assert.True(dialog.Cancel)
         End Using
+    End Sub
+
+    Private Function Control(name As String) As AddinExpress.MSO.ADXControl
+        Return CType(Member(Addin, name), AddinExpress.MSO.ADXControl)
+    End Function
+
+    <Fact>
+    Public Sub A5_UndoAndRedo_RestoreTheSheetAroundADataRequest()
+        Start("ZIP", "07869-4212")
+        SetMember(Addin, "UseUndoAndRedoFeature", True)
+        Host.Perform("A2")
+        Dim book = Host.Application.ActiveWorkbook
+        book.SaveAs(AppDomain.CurrentDomain.BaseDirectory & book.Name)
+
+        ' Behind the licence check, as the ZenvaNix button goes on: a snapshot before the request,
+        ' then the request, at whose end LoadData takes the snapshot after it.
+        CType(Member(Addin, "UndoActions"), Hashtable)(book.Name) = New UndoActionData With {.WorkbookName = book.Name, .WorksheetName = "Sheet1", .LastIdentifierLoc = "$A$2", .TotalActions = 1, .CurrentActionNumber = 1}
+        CallPrivate(Addin, "SaveUndo", book.Name, "Sheet1", 1, "$A$2")
+        RunMaster(User, Password, Sub(dialog)
+                                      Choose(dialog, "JALRARENZip4Data", "Street Name")
+                                      Dialogs.Press(dialog, "OK")
+                                  End Sub)
+        CallPrivate(Addin, "ShowHideUndoButtons", True)
+        Assert.Equal("MOUNT PLEASANT", Cell("B2"))
+
+        Assert.Empty(Dialogs.Drive(Sub() Host.Perform("cmbtnUndo")))
+        Assert.Equal({"", "", "07869-4212"}, {Cell("B1"), Cell("B2"), Cell("A2")})
+        Assert.True(Control("rbbRedo").Visible)
+
+        Host.Perform("rbbRedo")
+        Assert.Equal({"Street Name", "MOUNT PLEASANT"}, {Cell("B1"), Cell("B2")})
+        Assert.False(Control("cmbtnRedo").Visible)
+        Assert.True(Control("cmbtnUndo").Visible)
+
+        Host.Perform("rbbUndo")
+        Host.Perform("rbbUndo")
+        Assert.Equal("", Cell("B2"))
+        Assert.False(Control("rbbUndo").Visible)
+        Assert.Equal(book.Name, Host.Application.ActiveWorkbook.Name)
+        Assert.Equal(1, Host.Application.Workbooks.Count)
     End Sub
 
     <Fact>
