@@ -40,7 +40,8 @@ Public Class frmVerifyAddress
             Dim lastColumn As Integer = addresses.Column + addresses.Columns.Count - 1
             Dim points As New List(Of String)
             For row As Integer = addresses.Row To addresses.Row + addresses.Rows.Count - 1
-                Dim text = Function(column As Integer) Trim(CStr(sheet.Cells(row, column).Text))
+                Dim current As Integer = row
+                Dim text = Function(column As Integer) Trim(CStr(sheet.Cells(current, column).Text))
                 If optOneCell.Checked Then
                     Dim address As String = text(addresses.Column)
                     Dim comma As Integer = address.IndexOf(","c)
