@@ -1,4 +1,3 @@
-Imports AddinExpress.MSO
 Imports Excel = Microsoft.Office.Interop.Excel
 
 ''' <summary>
@@ -7,10 +6,6 @@ Imports Excel = Microsoft.Office.Interop.Excel
 ''' </summary>
 Public Class AddinTests
     Inherits HostTest
-
-    Private Function Control(name As String) As ADXControl
-        Return CType(Member(Addin, name), ADXControl)
-    End Function
 
     Private Shared Function Decrypt(value As String) As String
         Return Common.DecryptString(value, Common.SystemPassCode)

@@ -19,6 +19,13 @@ Public Class DataRequestTests
         LogIn(user, password)
         Assert.Empty(Dialogs.Drive(Sub() Host.Perform("rbbZenvaNix")))
         Assert.True(CBool(CallPrivate(Addin, "DownloadDataFeeds")))
+        Return Master(fill)
+    End Function
+
+    ''' <summary>
+    ''' Runs Master (a normal request) with its dialog filled in by fill.
+    ''' </summary>
+    Private Function Master(fill As Action(Of Form)) As List(Of String)
         Dim actionType = GetType(AddinModule).GetNestedType("ZenvaNixActionType", BindingFlags.NonPublic)
         Return Dialogs.Drive(Sub() CallPrivate(Addin, "Master", [Enum].ToObject(actionType, 0), "", ""), fill)
     End Function
@@ -80,10 +87,6 @@ Public Class DataRequestTests
             Assert.True(dialog.Cancel)
         End Using
     End Sub
-
-    Private Function Control(name As String) As AddinExpress.MSO.ADXControl
-        Return CType(Member(Addin, name), AddinExpress.MSO.ADXControl)
-    End Function
 
     <Fact>
     Public Sub A5_UndoAndRedo_RestoreTheSheetAroundADataRequest()
@@ -149,11 +152,10 @@ Public Class DataRequestTests
         Assert.Equal({"keep me", "", "Street Name", "MOUNT PLEASANT", "WACKER"}, {Cell("B2"), Cell("B1"), Cell("C1"), Cell("C2"), Cell("C3")})
 
         Host.Perform("A2")
-        Dialogs.Drive(Sub() CallPrivate(Addin, "Master", [Enum].ToObject(GetType(AddinModule).GetNestedType("ZenvaNixActionType", BindingFlags.NonPublic), 0), "", ""),
-                      Sub(dialog)
-                          Dialogs.Find(Of RadioButton)(dialog, "optRangeOverride").Checked = True
-                          Dialogs.Press(dialog, "OK")
-                      End Sub)
+        Master(Sub(dialog)
+                   Dialogs.Find(Of RadioButton)(dialog, "optRangeOverride").Checked = True
+                   Dialogs.Press(dialog, "OK")
+               End Sub)
         Assert.Equal({"Street Name", "MOUNT PLEASANT", "WACKER"}, {Cell("B1"), Cell("B2"), Cell("B3")})
     End Sub
 

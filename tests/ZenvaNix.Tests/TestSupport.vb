@@ -93,6 +93,10 @@ Public MustInherit Class HostTest
         End Get
     End Property
 
+    Protected Function Control(name As String) As AddinExpress.MSO.ADXControl
+        Return CType(Member(Addin, name), AddinExpress.MSO.ADXControl)
+    End Function
+
     Protected Function Cell(address As String) As String
         Return CStr(Host.Application.Range(address).Text)
     End Function
