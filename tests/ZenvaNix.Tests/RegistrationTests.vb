@@ -1,3 +1,5 @@
+Imports System.IO
+
 ''' <summary>
 ''' ClickOnce's first-run UI and the registration service's calls (Data), against the service
 ''' stand-in: a licence server that refuses every registration, and a sign-up service.
@@ -10,7 +12,12 @@ Public Class RegistrationTests
     End Function
 
     <Fact>
-    Public Sub A14_FirstRun_RegistersADemoAccount_ThenTheRefusedCheckAsksAgain()
+    Public Sub A14_FirstRun_RegistersADemoAccount_StartsExcel_ThenTheRefusedCheckAsksAgain()
+        ' The start of Excel reaches the stand-in stubs/Excel.exe, which records the path it was started under.
+        Dim stubs = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs"))
+        Dim log = Path.GetTempFileName()
+        Environment.SetEnvironmentVariable("PATH", stubs & Path.PathSeparator & Environment.GetEnvironmentVariable("PATH"))
+        Environment.SetEnvironmentVariable("XDG_OPEN_LOG", log)
         Start("ZIP")
         RegistryHelper.SetValue("JALRARENZip4Data", "last fields")
 
@@ -30,11 +37,14 @@ Public Class RegistrationTests
         Assert.True(CInt(Stored("CustID")) > 1000)
         Assert.Equal("True", RegistryHelper.GetValue("ShowInstructionsAtStartup"))
         Assert.Equal("", RegistryHelper.GetValue("JALRARENZip4Data"))
+        Threading.Thread.Sleep(500)
+        Assert.Equal({Path.Combine(stubs, "Excel.exe")}, File.ReadAllLines(log))
 
         ' Registered, the check asks the licence server stand-in, which refuses: the form again.
         shown = Dialogs.Drive(Sub() Host.Perform("clickonce"), Sub(registration) Dialogs.Press(registration, "Close"))
         Assert.Equal({"ZenvaNix Registration"}, shown)
         Assert.Equal("Not Registered", Data.CheckRegistration().Reason)
+        File.Delete(log)
     End Sub
 
     <Fact>
