@@ -88,8 +88,9 @@ Partial Public Class AddinModule
 
                 Dim CTU As UndoActionData
 
-                ' UndoActions keeps one record per workbook name. Each new action advances both
-                ' TotalActions and CurrentActionNumber by one.
+                ' UndoActions keeps one record per workbook name. Each new action advances
+                ' CurrentActionNumber by one and makes it the last action, so undone actions
+                ' can no longer be redone.
                 If UndoActions.ContainsKey(WorkbookName) Then
 
                     CTU = CType(UndoActions.Item(WorkbookName), UndoActionData)
@@ -97,7 +98,7 @@ Partial Public Class AddinModule
                     CTU.WorkbookName = WorkbookName
                     CTU.WorksheetName = WorksheetName
                     CTU.LastIdentifierLoc = LastIdentifierLoc
-                    CTU.TotalActions = CTU.TotalActions + 1
+                    CTU.TotalActions = CTU.CurrentActionNumber + 1
                     CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
 
                     UndoActions.Item(WorkbookName) = CTU
@@ -195,11 +196,13 @@ Partial Public Class AddinModule
             If ExcelApp.ActiveCell Is Nothing Then
                 System.Windows.Forms.MessageBox.Show("The selected cell must contain a valid data index.", "Missing Required Data",
                                                     System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                Exit Sub
             End If
 
             If InStr(1, LCase(ExcelApp.ActiveCell.Value), "error") <> 0 Then
                 System.Windows.Forms.MessageBox.Show("The selected cell must contain a valid data index.", "Missing Required Data",
                                                     System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
+                Exit Sub
             End If
 
             If Me.UseUndoAndRedoFeature = True Then
@@ -226,7 +229,7 @@ Partial Public Class AddinModule
                     CTU.WorkbookName = WorkbookName
                     CTU.WorksheetName = WorksheetName
                     CTU.LastIdentifierLoc = LastIdentifierLoc
-                    CTU.TotalActions = CTU.TotalActions + 1
+                    CTU.TotalActions = CTU.CurrentActionNumber + 1
                     CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
 
                     UndoActions.Item(WorkbookName) = CTU
@@ -293,7 +296,7 @@ Partial Public Class AddinModule
                         CTU.WorkbookName = WorkbookName
                         CTU.WorksheetName = WorksheetName
                         CTU.LastIdentifierLoc = LastIdentifierLoc
-                        CTU.TotalActions = CTU.TotalActions + 1
+                        CTU.TotalActions = CTU.CurrentActionNumber + 1
                         CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
 
                         UndoActions.Item(WorkbookName) = CTU
@@ -550,7 +553,8 @@ Partial Public Class AddinModule
             End Using
 
         Catch ex As Exception
-
+            System.Windows.Forms.MessageBox.Show("ZenvaNix.ShowSettings: " & ex.Message, "Unable To Complete Request",
+                                                 System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Error)
         Finally
             ExcelApp.Cursor = Excel.XlMousePointer.xlDefault
         End Try

@@ -38,6 +38,7 @@ Partial Public Class AddinModule
                                 "Missing Required Data", _
                                 MessageBoxButtons.OK, _
                                 MessageBoxIcon.Error)
+                Exit Sub
             End If
 
             If InStr(1, LCase(ExcelApp.ActiveCell.Value), "error") Then
@@ -45,7 +46,7 @@ Partial Public Class AddinModule
                                 "Missing Required Data", _
                                 MessageBoxButtons.OK, _
                                 MessageBoxIcon.Error)
-
+                Exit Sub
             End If
 
             If UseUndoAndRedoFeature = True Then
@@ -72,7 +73,7 @@ Partial Public Class AddinModule
                     CurrentUndoAction.WorkbookName = ActiveWorkbookname
                     CurrentUndoAction.WorksheetName = ActiveSheetName
                     CurrentUndoAction.LastIdentifierLoc = ActiveCellAddress
-                    CurrentUndoAction.TotalActions = CurrentUndoAction.TotalActions + 1
+                    CurrentUndoAction.TotalActions = CurrentUndoAction.CurrentActionNumber + 1
                     CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
                     UndoActions.Item(ActiveWorkbookname) = CurrentUndoAction
                 Else
@@ -140,7 +141,7 @@ Partial Public Class AddinModule
                         CurrentUndoAction.WorkbookName = ActiveWorkbookname
                         CurrentUndoAction.WorksheetName = ActiveSheetName
                         CurrentUndoAction.LastIdentifierLoc = LastIdentifierLoc
-                        CurrentUndoAction.TotalActions = CurrentUndoAction.TotalActions + 1
+                        CurrentUndoAction.TotalActions = CurrentUndoAction.CurrentActionNumber + 1
                         CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
                         UndoActions.Item(ActiveWorkbookname) = CurrentUndoAction
                     Else
@@ -336,7 +337,7 @@ Partial Public Class AddinModule
                 ' swallowed so a first run with an empty folder still continues.
                 Try
                     Kill(StoragePath & "*.xls")
-                    Kill(StoragePath & ".xlsx")
+                    Kill(StoragePath & "*.xlsx")
                 Catch ex As Exception
                 End Try
             End If

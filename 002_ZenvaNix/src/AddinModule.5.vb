@@ -404,11 +404,12 @@ skiprowdown:
 			For JALRARENRow As Integer = StartRow To EndRow
 				For FieldCount As Integer = StartCol To EndCol
 					' A heading row of 0 means the first symbol is in row 1. Headings are turned
-					' off and the loop variable moves to row 1 so the cell reads below stay on the
-					' sheet.
+					' off and the block, with the loop variable, starts at row 1 so the cell reads
+					' below stay on the sheet.
 					If JALRARENRow = 0 Then
 						MsgBox("Headings will not be shown since you have a data reference in the first row of the spreadsheet!", MsgBoxStyle.Exclamation, "Headings Will Not Fit")
 						JALRARENRow = 1
+						StartRow = 1
 						_LastRequest.ShowHeadings = False
 					End If
 
@@ -420,6 +421,7 @@ skiprowdown:
 							HeadingOverwrite = True
 							MsgBox("Headings will not be shown since you have a data reference in the first column of the spreadsheet!", MsgBoxStyle.Exclamation, "Headings Will Not Fit")
 							FieldCount = 1
+							StartCol = 1
 							_LastRequest.ShowHeadings = False
 						End If
 					End If
@@ -746,13 +748,16 @@ no_problem:
 			End If
 
 		Catch X As Exception
-			' Same restore steps as the failed-request path, then the function returns False.
+			' Same restore steps as the failed-request path, once the sheet and the first cell are
+			' known, then the function returns False.
 			MsgBox(X.Message)
-			If SheetProtect = 1 Then
-				ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Protect("")
+			If SheetName IsNot Nothing AndAlso Row_sel > 0 AndAlso Col_sel > 0 Then
+				If SheetProtect = 1 Then
+					ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Protect("")
+				End If
+				ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Activate
+				ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Cells(Row_sel, Col_sel).Select
 			End If
-			ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Activate
-			ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Cells(Row_sel, Col_sel).Select
 
 			ExcelApp.DisplayAlerts = True
 			ExcelApp.ScreenUpdating = True

@@ -230,6 +230,8 @@ Partial Public Class AddinModule
                                     .Cells(currentRow, Col_sel + 1 + (OuterLoopCount * currentBatchSize)) = String.Empty
                                 ElseIf (symbolData(i).Length = 0) Then
                                     .Cells(currentRow, Col_sel + 1 + (OuterLoopCount * currentBatchSize)) = "N/A"
+                                ElseIf (SelectedFieldNamesArray(i) = "zip5") Then
+                                    .Cells(currentRow, Col_sel + 1 + (OuterLoopCount * currentBatchSize)) = Common.FormatZip(symbolData(i))
                                 Else
                                     .Cells(currentRow, Col_sel + 1 + (OuterLoopCount * currentBatchSize)) = symbolData(i)
                                 End If
@@ -241,12 +243,13 @@ Partial Public Class AddinModule
                 Next
 
                 If IndexListStyle = "Columns" Then
-                    ' Undoes the 150 per-row increments, so a full batch returns Row_sel to the
-                    ' first code's row. Col_sel + 1 reverses the decrement made before writing.
-                    Row_sel = Row_sel - currentBatchSize
+                    ' Undoes the per-row increments, so every batch, the last and shorter one
+                    ' too, returns Row_sel to the first code's row. Col_sel + 1 reverses the
+                    ' decrement made before writing.
+                    Row_sel = Row_sel - ReturnData.Tables(1).Rows.Count
                     Col_sel = Col_sel + 1
                 Else
-                    Col_sel = Col_sel - currentBatchSize + 1
+                    Col_sel = Col_sel - ReturnData.Tables(1).Rows.Count + 1
                 End If
 
             Next
@@ -277,6 +280,9 @@ Partial Public Class AddinModule
             ' Runs after success, cancellation, error or the usage-limit exit alike, so every run
             ' gets an undo entry.
             If (UseUndoAndRedoFeature) Then
+                ' The entry belongs to the sheet of the request, also when the user switched
+                ' workbooks or sheets during the download.
+                ExcelApp.Workbooks(ActiveWorkbookName).Worksheets(ActiveSheetName).Activate()
                 Dim excelWorkbookName As String = ExcelApp.ActiveWorkbook.Name
                 Dim excelWorksheetName As String = ExcelApp.ActiveSheet.Name
                 Dim lastIdentifierLocation As String = ExcelApp.ActiveCell.Address(RowAbsolute:=Reflection.Missing.Value, ColumnAbsolute:=Reflection.Missing.Value, ReferenceStyle:=Excel.XlReferenceStyle.xlA1, External:=Reflection.Missing.Value, RelativeTo:=Reflection.Missing.Value)
@@ -289,7 +295,7 @@ Partial Public Class AddinModule
                     excelActionData.WorkbookName = excelWorkbookName
                     excelActionData.WorksheetName = excelWorksheetName
                     excelActionData.LastIdentifierLoc = lastIdentifierLocation
-                    excelActionData.TotalActions = excelActionData.TotalActions + 1
+                    excelActionData.TotalActions = excelActionData.CurrentActionNumber + 1
                     excelActionData.CurrentActionNumber = excelActionData.CurrentActionNumber + 1
                     UndoActions(excelWorkbookName) = excelActionData
                 Else

@@ -345,7 +345,7 @@ Public Class Common
     Public Shared Function NumToLetter(ByVal Col As Integer) As String
 
         If Col > 26 Then
-            Return NumToLetter(Math.Floor(Col / 26)) + NumToLetter(Col Mod 26)
+            Return NumToLetter((Col - 1) \ 26) + NumToLetter((Col - 1) Mod 26 + 1)
         End If
 
         Return (ChrW(Col + 64)).ToString
@@ -375,6 +375,8 @@ Public Class Common
                     arDataPoints.Add(strSplit(i).ToString)
                 End If
             Next
+            ' The rest goes on without the leading space it started from and the last comma.
+            strRemainingData = strRemainingData.Substring(1, strRemainingData.Length - 2)
         Else
             For i As Integer = 0 To strSplit.Length - 1
                 arDataPoints.Add(strSplit(i).ToString)

@@ -16,6 +16,7 @@ Public Class RegistryHelper
         If o.GetValue("ShowInstructionsAtStartup") Is Nothing Then
             o.SetValue("ShowInstructionsAtStartup", "1", RegistryValueKind.String)
         End If
+        o.Close()
     End Sub
 
 
@@ -44,6 +45,7 @@ Public Class RegistryHelper
             If CDXSKey.GetValue("UseUndoAndRedoFeature") Is Nothing Then
                 CDXSKey.SetValue("UseUndoAndRedoFeature", "False", RegistryValueKind.String)
             End If
+            CDXSKey.Close()
         Catch ex As Exception
             ' Any exception, such as denied registry access, is reported only by returning False.
             Success = False
@@ -76,6 +78,7 @@ Public Class RegistryHelper
                         'which excel uses to store locations of udfs
 
                     Next
+                    udfKey.Close()
                 End If
             Next
 
@@ -96,6 +99,7 @@ Public Class RegistryHelper
             End If
 
             JALRARENKey.SetValue(RegKey, RegValue)
+            JALRARENKey.Close()
         Catch ex As Exception
             Success = False
         End Try
@@ -114,6 +118,7 @@ Public Class RegistryHelper
             End If
 
             Success = CStr(JALRARENKey.GetValue(RegKey, ""))
+            JALRARENKey.Close()
         Catch ex As Exception
             ' Any failure returns the literal "Error", while a missing value returns an empty
             ' string.

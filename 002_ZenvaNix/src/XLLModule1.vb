@@ -176,7 +176,8 @@ Public Class XLLModule1
 
                     Else
                         'set array values
-                        For ix = 0 To UBound(ZipDataArray) - 1
+                        ReDim vDataReturn(UBound(ZipDataArray), 0)
+                        For ix = 0 To UBound(ZipDataArray)
                             If Field = "Zip5" Then
                                 vDataReturn(ix, 0) = FormatZip(ZipDataArray(ix))
                             Else
@@ -392,12 +393,15 @@ Public Class XLLModule1
 
                         'Build | delimited text of data point information
                         For jx = ix * iErrorNum To Math.Min(vAddress.Length - 1, ((ix + 1) * iErrorNum) - 1)
+                            ' The address is encoded once, before the comma is looked for, so
+                            ' the split falls at the same place in the text that is sent.
                             Dim zaddress As String = vAddress(jx, 0)
+                            zaddress = zaddress.NonAsciiEncode()
 
                             Dim index As Integer
                             index = InStr(1, zaddress, ",")
                             If index = 0 Then
-                                zaddress = zaddress.NonAsciiEncode().Replace(";", ",")
+                                zaddress = zaddress.Replace(";", ",")
                                 index = InStr(1, zaddress, ",")
                             End If
 
@@ -405,9 +409,9 @@ Public Class XLLModule1
                             ' Main St;Springfield IL 62701|". The part after the comma keeps any
                             ' leading space.
                             If index > 0 Then
-                                sb.Append(Left(zaddress.NonAsciiEncode(), index - 1))
+                                sb.Append(Left(zaddress, index - 1))
                                 sb.Append(";")
-                                sb.Append(Mid(zaddress.NonAsciiEncode(), index + 1))
+                                sb.Append(Mid(zaddress, index + 1))
                                 sb.Append("|")
                             Else
                                 ' If no separator is found, the whole text is sent as both the
@@ -517,8 +521,10 @@ Public Class XLLModule1
                                 vAddress2(ix, 0) = zarray(ix, 0)
                             Next
                         Catch ex As Exception
-                            vAddress(0, 0) = "Invalid Address2 Input Range"
-                            Return vAddress
+                            For ix = 0 To vAddress.Length - 1
+                                vData(ix, 0) = "Invalid Address2 Input Range"
+                            Next
+                            Return vData
                         End Try
                     End If
 
@@ -539,8 +545,10 @@ Public Class XLLModule1
                                 vCity2(ix, 0) = zarray(ix, 0)
                             Next
                         Catch ex As Exception
-                            vAddress(0, 0) = "Invalid City Input Range"
-                            Return vAddress
+                            For ix = 0 To vAddress.Length - 1
+                                vData(ix, 0) = "Invalid City Input Range"
+                            Next
+                            Return vData
                         End Try
                     End If
 
@@ -561,8 +569,10 @@ Public Class XLLModule1
                                 vState2(ix, 0) = zarray(ix, 0)
                             Next
                         Catch ex As Exception
-                            vAddress(0, 0) = "Invalid State Input Range"
-                            Return vAddress
+                            For ix = 0 To vAddress.Length - 1
+                                vData(ix, 0) = "Invalid State Input Range"
+                            Next
+                            Return vData
                         End Try
                     End If
 
@@ -719,7 +729,7 @@ Public Class XLLModule1
                     Dim username As String = DecryptString(SessionUsername, SystemPassCode)
                     Dim password As String = DecryptString(SessionPassword, SystemPassCode)
                     ' A FeedType other than these three leaves z unset. The next access then
-                    ' throws, and the empty Catch returns whatever was collected so far.
+                    ' throws, and the Catch hands the error on to the worksheet function.
                     Select Case FeedType
                         Case "JALRARENCanadianData"
                             z = ZD.GetCanadian(username, password, row, False)
@@ -761,6 +771,7 @@ Public Class XLLModule1
                     Next
                 Next
             Catch ex As Exception
+                Throw
             Finally
             End Try
 

@@ -68,6 +68,8 @@ Public Class DataRequestTests
         Assert.Equal({"MOUNT PLEASANT", "", "07869"}, {Cell("B2"), Cell("C2"), Cell("D2")})
         Assert.Equal({"WACKER", "", "60606"}, {Cell("B3"), Cell("C3"), Cell("D3")})
         Assert.Equal({"No data found for '99999-0000'", ""}, {Cell("B4"), Cell("C4")})
+        ' The request's first cell is where it was, also after a batch shorter than 150.
+        Assert.Equal(2, CInt(Member(Addin, "Row_sel")))
         Assert.Equal("Bold", Format("B1", "Font.FontStyle"))
         Assert.Null(Format("C1", "Font.FontStyle"))
         Assert.Equal(8, Format("D3", "Font.Size"))
@@ -122,6 +124,13 @@ Public Class DataRequestTests
         Assert.False(Control("rbbUndo").Visible)
         Assert.Equal(book.Name, Host.Application.ActiveWorkbook.Name)
         Assert.Equal(1, Host.Application.Workbooks.Count)
+
+        ' A new request after the undos drops what they undid: nothing is left to redo.
+        Host.Perform("A2")
+        Master(Sub(dialog) Dialogs.Press(dialog, "OK"))
+        Dim undo = CType(CType(Member(Addin, "UndoActions"), Hashtable)(book.Name), UndoActionData)
+        Assert.Equal(1, undo.CurrentActionNumber)
+        Assert.Equal(1, undo.TotalActions)
     End Sub
 
     <Fact>
@@ -136,7 +145,8 @@ Public Class DataRequestTests
                                   End Sub)
 
         Assert.Equal({"Street Name", "MOUNT PLEASANT", "WACKER"}, {Cell("A2"), Cell("B2"), Cell("C2")})
-        Assert.Equal({"ZIP Code", "7869", "60606"}, {Cell("A3"), Cell("B3"), Cell("C3")})
+        Assert.Equal({"ZIP Code", "07869", "60606"}, {Cell("A3"), Cell("B3"), Cell("C3")})
+        Assert.Equal(2, CInt(Member(Addin, "Col_sel")))
     End Sub
 
     <Fact>
@@ -262,6 +272,19 @@ Public Class DataRequestTests
         Assert.Equal({"111893401"}, CType(Udf("GetDataField", "JALRARENTigerData", "60606-6306", "tlid", True), String()))
         Assert.Equal({"111893401"}, CType(Udf("GetDataField", "JALRARENTigerData", "60606-6306", "tlid", True), String()))
         Assert.Equal(used + 1, Common.Total_Used)
+
+        ' Past 1000 points the rest goes in another call, each point once.
+        Dim many = CType(Udf("GetDataField", "JALRARENZip4Data", String.Join(",", Enumerable.Repeat("60606-6306", 1000)) & ",07869-4212", "sname", True), String())
+        Assert.Equal(1001, many.Length)
+        Assert.Equal("MOUNT PLEASANT", many(1000))
+
+        ' A failed call is handed on, for the worksheet function to show.
+        Assert.Throws(Of TargetInvocationException)(Function() Udf("GetDataField", "NoSuchFeed", "60606-6306", "sname", True))
+    End Sub
+
+    <Fact>
+    Public Sub NumToLetter_NamesTheColumnsAsExcelDoes()
+        Assert.Equal({"Z", "AA", "AZ", "ZZ", "AAA"}, {26, 27, 52, 702, 703}.Select(Function(column) Common.NumToLetter(column)))
     End Sub
 
 End Class
