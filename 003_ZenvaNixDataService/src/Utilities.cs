@@ -84,9 +84,9 @@ namespace ZenvaNix.DataService
                 verifyAddressResponse.Responses.ForEach(response =>
                 {
                     var obj = JALRAREN.Common.Caching.GlobalCaching.GlobalCachingProvider.Instance.GetItem(string.Format("{0}:{1}", "VerifyAddress", response.DataPointRequest.Trim().ToUpper()));
-                    // A response is added to the cache only if its key is not already present, so
-                    // an existing entry is kept even when overrideCache is true.
-                    if (obj == null)
+                    // A response is added to the cache when its key is not present yet, and replaces
+                    // the cached entry when overrideCache is true.
+                    if (obj == null || overrideCache)
                     {
                         JALRAREN.Common.Caching.GlobalCaching.GlobalCachingProvider.Instance.AddItem(string.Format("{0}:{1}", "VerifyAddress", response.DataPointRequest.Trim().ToUpper()), response);
                     }

@@ -94,7 +94,7 @@ namespace ZenvaNix.DataService
                     {
                         found[key] = point;
                     }
-                    if (cache.GetItem(cacheKey(point.DataPointRequest)) == null)
+                    if (overrideCache || cache.GetItem(cacheKey(point.DataPointRequest)) == null)
                     {
                         cache.AddItem(cacheKey(point.DataPointRequest), point);
                     }
