@@ -23,7 +23,10 @@ namespace ZenvaNix.SetupManager.Helpers
                 // fresh profile.
                 if (topKey == null)
                     topKey = Registry.CurrentUser.CreateSubKey(parent, RegistryKeyPermissionCheck.ReadWriteSubTree);
-                topKey.SetValue(key, value);
+                using (topKey)
+                {
+                    topKey.SetValue(key, value);
+                }
             }
             catch (Exception)
             {
@@ -41,10 +44,12 @@ namespace ZenvaNix.SetupManager.Helpers
             {   
                 // A missing key yields null, and the exception it then causes ends in the ""
                 // return below.
-                RegistryKey pKey = Registry.CurrentUser.OpenSubKey(node, true);                
-                // A missing value also yields "", so the caller cannot tell it from a missing key
-                // or a failed read.
-                result = pKey.GetValue(key, "").ToString();
+                using (RegistryKey pKey = Registry.CurrentUser.OpenSubKey(node, true))
+                {
+                    // A missing value also yields "", so the caller cannot tell it from a missing key
+                    // or a failed read.
+                    result = pKey.GetValue(key, "").ToString();
+                }
             }
             catch (Exception)
             {                
@@ -57,9 +62,11 @@ namespace ZenvaNix.SetupManager.Helpers
         {
             try
             {                
-                RegistryKey pKey = Registry.CurrentUser.OpenSubKey(node, true);                
-                // Deleting a value that does not exist throws, and the empty catch hides it.
-                pKey.DeleteValue(key);
+                using (RegistryKey pKey = Registry.CurrentUser.OpenSubKey(node, true))
+                {
+                    // Deleting a value that does not exist throws, and the empty catch hides it.
+                    pKey.DeleteValue(key);
+                }
             }
             catch (Exception)
             {
