@@ -280,7 +280,7 @@ Partial Public Class AddinModule
         Me.cmbtnUndo.ImageList = Me.SmallIcons
         Me.cmbtnUndo.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.cmbtnUndo.Style = AddinExpress.MSO.ADXMsoButtonStyle.adxMsoButtonIconAndCaption
-        Me.cmbtnUndo.UpdateCounter = xlInsideVertical
+        Me.cmbtnUndo.UpdateCounter = 11
         '
         'cmbtnRedo
         '
@@ -290,7 +290,7 @@ Partial Public Class AddinModule
         Me.cmbtnRedo.ImageList = Me.SmallIcons
         Me.cmbtnRedo.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.cmbtnRedo.Style = AddinExpress.MSO.ADXMsoButtonStyle.adxMsoButtonIconAndCaption
-        Me.cmbtnRedo.UpdateCounter = xlInsideVertical
+        Me.cmbtnRedo.UpdateCounter = 11
         '
         'cmbtnWebsite
         '
@@ -300,7 +300,7 @@ Partial Public Class AddinModule
         Me.cmbtnWebsite.ImageList = Me.SmallIcons
         Me.cmbtnWebsite.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.cmbtnWebsite.Style = AddinExpress.MSO.ADXMsoButtonStyle.adxMsoButtonIconAndCaption
-        Me.cmbtnWebsite.UpdateCounter = xlInsideHorizontal
+        Me.cmbtnWebsite.UpdateCounter = 12
         '
         'cmbtnHelp
         '
@@ -310,7 +310,7 @@ Partial Public Class AddinModule
         Me.cmbtnHelp.ImageList = Me.SmallIcons
         Me.cmbtnHelp.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.cmbtnHelp.Style = AddinExpress.MSO.ADXMsoButtonStyle.adxMsoButtonIconAndCaption
-        Me.cmbtnHelp.UpdateCounter = xlInsideHorizontal
+        Me.cmbtnHelp.UpdateCounter = 12
         '
         'cmbtnLicense
         '
@@ -320,7 +320,7 @@ Partial Public Class AddinModule
         Me.cmbtnLicense.ImageList = Me.SmallIcons
         Me.cmbtnLicense.ImageTransparentColor = System.Drawing.Color.Transparent
         Me.cmbtnLicense.Style = AddinExpress.MSO.ADXMsoButtonStyle.adxMsoButtonIconAndWrapCaption
-        Me.cmbtnLicense.UpdateCounter = xlInsideVertical
+        Me.cmbtnLicense.UpdateCounter = 11
         '
         'cmbtnDataUsage
         '
@@ -350,7 +350,7 @@ Partial Public Class AddinModule
         Me.ctmZenvaNix.SupportedApp = AddinExpress.MSO.ADXOfficeHostApp.ohaExcel
         Me.ctmZenvaNix.SupportedApps = AddinExpress.MSO.ADXOfficeHostApp.ohaExcel
         Me.ctmZenvaNix.Temporary = True
-        Me.ctmZenvaNix.UpdateCounter = xlInsideHorizontal
+        Me.ctmZenvaNix.UpdateCounter = 12
         '
         'cmbPopup1
         '

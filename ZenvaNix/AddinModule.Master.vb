@@ -38,9 +38,9 @@ Partial Public Class AddinModule
 		Dim MaxRowIndex As Long
 		Dim MaxColIndex As Long
 
-		' Row and column limits of the two Excel grid sizes. The list scans below stop at these
-		' edges.
-		If ExcelVersion >= xlInsideHorizontal Then
+		' Row and column limits of the two Excel grid sizes; version 12 (Excel 2007) brought the
+		' larger one. The list scans below stop at these edges.
+		If ExcelVersion >= 12 Then
 			MaxRowIndex = 1048576
 			MaxColIndex = 16384
 		Else
