@@ -4,10 +4,6 @@ Imports System.IO.Path
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop
 
-Imports JALRAREN.Common.Constants
-Imports JALRAREN.ZipData.Standards
-Imports ZenvaNix.AddressDataService
-
 Partial Public Class AddinModule
 
     Inherits AddinExpress.MSO.ADXAddinModule

@@ -4,8 +4,6 @@ Imports AddinExpress.MSO
 Imports System.Windows.Forms
 Imports ZenvaNix.Common
 
-Imports ZenvaNix.ZenvaNixDataService
-
 Imports JALRARENZipData = JALRAREN.Data.Entities.ZipData
 
 Partial Public Class AddinModule

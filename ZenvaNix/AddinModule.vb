@@ -1,13 +1,9 @@
 Imports System.Reflection
 Imports System.ComponentModel
-Imports AddinExpress.Reflection
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop
 Imports AddinExpress.MSO
-Imports JALRARENZipStream
 Imports JALRAREN.Data.Entities.ZipData
-Imports ZenvaNix.DataService.DIClient
-Imports ZenvaNix.DataService.DIEntities
 Imports System.Drawing.Text
 
 
