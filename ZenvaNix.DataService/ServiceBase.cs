@@ -73,9 +73,7 @@ namespace ZenvaNix.DataService
         {
             // ASCII encoding turns any non-ASCII character in the username or password into '?'
             // before Base64.
-            var toEncodeAsBytes = Encoding.ASCII.GetBytes(input);
-            var returnValue = Convert.ToBase64String(toEncodeAsBytes);
-            return returnValue;
+            return Convert.ToBase64String(Encoding.ASCII.GetBytes(input));
         }
     }
 }

@@ -51,7 +51,7 @@ namespace ZenvaNix.SetupManager
         private static void OpenWelcomeFile()
         {
             string folderPath = String.Format("{0}\\{1}\\{2}.xlsm",
-                        Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData).ToString(),
+                        Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData),
                         "JALRARENTechnologies\\ZenvaNix", "Welcome");
             try
             {
@@ -94,7 +94,7 @@ namespace ZenvaNix.SetupManager
             try
             {
                 string batPath = String.Format("{0}\\{1}\\{2}.bat",
-                    Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToString(),
+                    Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles),
                     "ZenvaNix", "RegisterUser_ZenvaNix");
 
                 System.Diagnostics.ProcessStartInfo process = new System.Diagnostics.ProcessStartInfo();
@@ -116,7 +116,7 @@ namespace ZenvaNix.SetupManager
             try
             {
                 string batPath = String.Format("{0}\\{1}\\{2}.bat",
-                    Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles).ToString(),
+                    Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles),
                     "ZenvaNix", "UnregisterUser_ZenvaNix");
 
                 System.Diagnostics.ProcessStartInfo process = new System.Diagnostics.ProcessStartInfo();

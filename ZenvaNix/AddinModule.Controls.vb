@@ -480,7 +480,7 @@ Partial Public Class AddinModule
     ''' </summary>
     Private ReadOnly Property StoragePath As String
         Get
-            Return AppDomain.CurrentDomain.BaseDirectory.ToString
+            Return AppDomain.CurrentDomain.BaseDirectory
         End Get
     End Property
 

@@ -141,11 +141,11 @@ Partial Public Class AddinModule
                             For i = 0 To SelectedFieldNamesArray.Length - 1
                                 If (IndexListStyle = "Columns") Then
                                     currentColumn = Colleft
-                                    .Cells(y + Row_sel, currentColumn) = (CType("Your calculation limit of " & limit, String)) & " has been exceeded."
+                                    .Cells(y + Row_sel, currentColumn) = "Your calculation limit of " & limit & " has been exceeded."
                                     currentColumn = currentColumn + 1
                                 Else
                                     currentRow = Rowtop
-                                    .Cells(currentRow, y + Col_sel + 1) = (CType("Your calculation limit of " & limit, String)) & " has been exceeded."
+                                    .Cells(currentRow, y + Col_sel + 1) = "Your calculation limit of " & limit & " has been exceeded."
                                     currentRow = currentRow + 1
                                 End If
                             Next
@@ -285,7 +285,7 @@ Partial Public Class AddinModule
                 ExcelApp.Workbooks(ActiveWorkbookName).Worksheets(ActiveSheetName).Activate()
                 Dim excelWorkbookName As String = ExcelApp.ActiveWorkbook.Name
                 Dim excelWorksheetName As String = ExcelApp.ActiveSheet.Name
-                Dim lastIdentifierLocation As String = ExcelApp.ActiveCell.Address(RowAbsolute:=Reflection.Missing.Value, ColumnAbsolute:=Reflection.Missing.Value, ReferenceStyle:=Excel.XlReferenceStyle.xlA1, External:=Reflection.Missing.Value, RelativeTo:=Reflection.Missing.Value)
+                Dim lastIdentifierLocation As String = ExcelApp.ActiveCell.Address
 
                 Dim excelActionData As UndoActionData
                 ' Undo entries are keyed by workbook name only. A run on another sheet of the same

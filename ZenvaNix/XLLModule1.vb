@@ -383,7 +383,6 @@ Public Class XLLModule1
                         'reset | delimited string containing data pointer information
 
                         Dim sb As New StringBuilder
-                        sb.Clear()
 
                         ' The counter rises once per single-cell call. A one-cell range has Length
                         ' 1 and counts the same as a plain value.
@@ -427,9 +426,8 @@ Public Class XLLModule1
                         Dim lines As String() = sb.ToString().Split(New Char() {"|"c})
                         Dim lines_list As New List(Of String)()
                         For Each line As String In lines
-                            Dim cleanLine As String = line
-                            If Not cleanLine.Length = 0 Then
-                                lines_list.Add(cleanLine)
+                            If Not line.Length = 0 Then
+                                lines_list.Add(line)
                             End If
                         Next
                         Dim u As ZenvaNix.DataService.Utilities = New ZenvaNix.DataService.Utilities()
@@ -439,15 +437,10 @@ Public Class XLLModule1
 
                         'Only update the DataPlanLimit stuff if the results were not grabbed out of the cache
                         If Not AddressDataTable.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
-                            Dim DataPlanLimit As Long = CLng(AddressDataTable.Tables(0).Rows(0)("DataPlanLimit"))
-                            Dim TotalUsed As Long = CLng(AddressDataTable.Tables(0).Rows(0)("TotalUsed"))
-                            Dim TotalRemaining As Long = CLng(AddressDataTable.Tables(0).Rows(0)("TotalRemaining"))
-                            Dim IsSubscription As Boolean = CBool(AddressDataTable.Tables(0).Rows(0)("IsSubscription"))
-
-                            DataPlan_Limit = DataPlanLimit
-                            Total_Used = TotalUsed
-                            Total_Remaining = TotalRemaining
-                            Common.IsSubscription = IsSubscription
+                            DataPlan_Limit = CLng(AddressDataTable.Tables(0).Rows(0)("DataPlanLimit"))
+                            Total_Used = CLng(AddressDataTable.Tables(0).Rows(0)("TotalUsed"))
+                            Total_Remaining = CLng(AddressDataTable.Tables(0).Rows(0)("TotalRemaining"))
+                            Common.IsSubscription = CBool(AddressDataTable.Tables(0).Rows(0)("IsSubscription"))
                         End If
 
                         ' An overrun larger than one batch (200) marks every cell, including those
@@ -611,7 +604,6 @@ Public Class XLLModule1
                         'reset | delimited string containing data pointer information
 
                         Dim sb As New StringBuilder
-                        sb.Clear()
 
                         If vAddress.Length = 1 Then
                             SingleArrayDataPointCount = SingleArrayDataPointCount + 1
@@ -639,9 +631,8 @@ Public Class XLLModule1
 
                         ' Add each line to the list.
                         For Each line As String In lines
-                            Dim cleanLine As String = line
-                            If Not cleanLine.Length = 0 Then
-                                lines_list.Add(cleanLine)
+                            If Not line.Length = 0 Then
+                                lines_list.Add(line)
                             End If
                         Next
                         Dim u As ZenvaNix.DataService.Utilities = New ZenvaNix.DataService.Utilities()
@@ -651,15 +642,10 @@ Public Class XLLModule1
 
                         'Only update the DataPlanLimit stuff if the results were not grabbed out of the cache
                         If Not AddressDataTable.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
-                            Dim DataPlanLimit As Long = CLng(AddressDataTable.Tables(0).Rows(0)("DataPlanLimit"))
-                            Dim TotalUsed As Long = CLng(AddressDataTable.Tables(0).Rows(0)("TotalUsed"))
-                            Dim TotalRemaining As Long = CLng(AddressDataTable.Tables(0).Rows(0)("TotalRemaining"))
-                            Dim IsSubscription As Boolean = CBool(AddressDataTable.Tables(0).Rows(0)("IsSubscription"))
-
-                            DataPlan_Limit = DataPlanLimit
-                            Total_Used = TotalUsed
-                            Total_Remaining = TotalRemaining
-                            Common.IsSubscription = IsSubscription
+                            DataPlan_Limit = CLng(AddressDataTable.Tables(0).Rows(0)("DataPlanLimit"))
+                            Total_Used = CLng(AddressDataTable.Tables(0).Rows(0)("TotalUsed"))
+                            Total_Remaining = CLng(AddressDataTable.Tables(0).Rows(0)("TotalRemaining"))
+                            Common.IsSubscription = CBool(AddressDataTable.Tables(0).Rows(0)("IsSubscription"))
                         End If
 
                         If (Total_Used - DataPlan_Limit) > iErrorNum Then
@@ -741,15 +727,10 @@ Public Class XLLModule1
 
                     'Only update the DataPlanLimit stuff if the results were not grabbed out of the cache
                     If Not z.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
-                        Dim DataPlanLimit As Long = CLng(z.Tables(0).Rows(0)("DataPlanLimit"))
-                        Dim TotalUsed As Long = CLng(z.Tables(0).Rows(0)("TotalUsed"))
-                        Dim TotalRemaining As Long = CLng(z.Tables(0).Rows(0)("TotalRemaining"))
-                        Dim IsSubscription As Boolean = CBool(z.Tables(0).Rows(0)("IsSubscription"))
-
-                        DataPlan_Limit = DataPlanLimit
-                        Total_Used = TotalUsed
-                        Total_Remaining = TotalRemaining
-                        Common.IsSubscription = IsSubscription
+                        DataPlan_Limit = CLng(z.Tables(0).Rows(0)("DataPlanLimit"))
+                        Total_Used = CLng(z.Tables(0).Rows(0)("TotalUsed"))
+                        Total_Remaining = CLng(z.Tables(0).Rows(0)("TotalRemaining"))
+                        Common.IsSubscription = CBool(z.Tables(0).Rows(0)("IsSubscription"))
                     End If
 
                     For Each r As DataRow In z.Tables(1).Rows
