@@ -18,18 +18,18 @@ namespace ZenvaNix.DataService
             // two calls at the same time.
             this.CreateGetRequest("/datafeeds.svc/json/getdatafeeds/", ContentType.Json, username, password);
 
-            IList<JALRAREN.Data.Entities.ZipData.DataFeed> retValue = null;
-            using (var thisHttpResponse = (System.Net.HttpWebResponse)this.request.GetResponse())
-            using (var thisStreamReader = new System.IO.StreamReader(thisHttpResponse.GetResponseStream()))
+            IList<JALRAREN.Data.Entities.ZipData.DataFeed> dataFeeds = null;
+            using (var httpResponse = (System.Net.HttpWebResponse)this.request.GetResponse())
+            using (var streamReader = new System.IO.StreamReader(httpResponse.GetResponseStream()))
             {
-                var returnValue = thisStreamReader.ReadToEnd();
+                var json = streamReader.ReadToEnd();
 
                 // The body is deserialized as a JSON array of data feeds.
-                retValue = JsonConvert.DeserializeObject<IList<JALRAREN.Data.Entities.ZipData.DataFeed>>(returnValue);
+                dataFeeds = JsonConvert.DeserializeObject<IList<JALRAREN.Data.Entities.ZipData.DataFeed>>(json);
             }
 
             // ToDataTable is called on the result even if the service returned the literal null.
-            return retValue.ToDataTable();
+            return dataFeeds.ToDataTable();
         }
 
         public DataTable GetAddressFields(string username, string password)
@@ -38,19 +38,19 @@ namespace ZenvaNix.DataService
             // endpoint.
             this.CreateGetRequest("/datafeeds.svc/json/getaddressfields/", ContentType.Json, username, password);
 
-            IList<JALRAREN.Data.Entities.ZipData.AddressField> retValue = null;
+            IList<JALRAREN.Data.Entities.ZipData.AddressField> addressFields = null;
 
             // Both the response and the reader are disposed, so the connection is released even if
             // deserialization throws.
             using (var httpResponse = (System.Net.HttpWebResponse)this.request.GetResponse())
             using (var streamReader = new System.IO.StreamReader(httpResponse.GetResponseStream()))
             {
-                var returnValue = streamReader.ReadToEnd();
+                var json = streamReader.ReadToEnd();
 
-                retValue = JsonConvert.DeserializeObject<IList<JALRAREN.Data.Entities.ZipData.AddressField>>(returnValue);
+                addressFields = JsonConvert.DeserializeObject<IList<JALRAREN.Data.Entities.ZipData.AddressField>>(json);
             }
 
-            return retValue.ToDataTable();
+            return addressFields.ToDataTable();
         }
     }
 }

@@ -62,22 +62,22 @@ namespace ZenvaNix.DataService
                 // The timeout is 120000 ms, which is two minutes.
                 this.request.Timeout = 120000;
 
-                var request = JsonConvert.SerializeObject(requestPoints);
+                var requestBody = JsonConvert.SerializeObject(requestPoints);
 
                 using (var streamWriter = new System.IO.StreamWriter(this.request.GetRequestStream()))
                 {
-                    streamWriter.Write(request);
+                    streamWriter.Write(requestBody);
                     streamWriter.Flush();
                     streamWriter.Close();
 
                     // The response is read inside the writer's using block, after the body has
                     // been flushed and closed.
                     var httpResponse = (System.Net.HttpWebResponse)this.request.GetResponse();
-                    using (var thisStreamReader = new System.IO.StreamReader(httpResponse.GetResponseStream()))
+                    using (var streamReader = new System.IO.StreamReader(httpResponse.GetResponseStream()))
                     {
-                        var returnValue = thisStreamReader.ReadToEnd();
+                        var json = streamReader.ReadToEnd();
 
-                        verifyAddressResponse = JsonConvert.DeserializeObject<JALRAREN.Data.Entities.ZipData.VerifyAddressResponse>(returnValue);
+                        verifyAddressResponse = JsonConvert.DeserializeObject<JALRAREN.Data.Entities.ZipData.VerifyAddressResponse>(json);
                     }
                 }
 

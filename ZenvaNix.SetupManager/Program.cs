@@ -50,14 +50,14 @@ namespace ZenvaNix.SetupManager
 
         private static void OpenWelcomeFile()
         {
-            string folderPath = String.Format("{0}\\{1}\\{2}.xlsm",
+            string welcomeFilePath = String.Format("{0}\\{1}\\{2}.xlsm",
                         Environment.GetFolderPath(Environment.SpecialFolder.CommonApplicationData),
                         "JALRARENTechnologies\\ZenvaNix", "Welcome");
             try
             {
                 // The path is handed to the shell, so the .xlsm opens in whatever program is
                 // associated with that extension.
-                System.Diagnostics.Process.Start(folderPath);
+                System.Diagnostics.Process.Start(welcomeFilePath);
             }
             catch
             {
@@ -97,13 +97,13 @@ namespace ZenvaNix.SetupManager
                     Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles),
                     "ZenvaNix", "RegisterUser_ZenvaNix");
 
-                System.Diagnostics.ProcessStartInfo process = new System.Diagnostics.ProcessStartInfo();
-                process.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
-                process.FileName = batPath;
+                System.Diagnostics.ProcessStartInfo startInfo = new System.Diagnostics.ProcessStartInfo();
+                startInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
+                startInfo.FileName = batPath;
 
                 // The call returns without waiting for the script to exit, and any launch failure
                 // is swallowed.
-                System.Diagnostics.Process.Start(process);                
+                System.Diagnostics.Process.Start(startInfo);                
             }
             catch
             {
@@ -119,11 +119,11 @@ namespace ZenvaNix.SetupManager
                     Environment.GetFolderPath(Environment.SpecialFolder.ProgramFiles),
                     "ZenvaNix", "UnregisterUser_ZenvaNix");
 
-                System.Diagnostics.ProcessStartInfo process = new System.Diagnostics.ProcessStartInfo();
-                process.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
-                process.FileName = batPath;
+                System.Diagnostics.ProcessStartInfo startInfo = new System.Diagnostics.ProcessStartInfo();
+                startInfo.WindowStyle = System.Diagnostics.ProcessWindowStyle.Hidden;
+                startInfo.FileName = batPath;
 
-                System.Diagnostics.Process.Start(process);
+                System.Diagnostics.Process.Start(startInfo);
             }
             catch
             {

@@ -69,12 +69,12 @@ Partial Public Class AddinModule
                 ' this block.
                 SavingUndo = True
 
-                Dim inComInstaled As Integer
+                Dim xlsPosition As Integer
                 ' InStr returns 0 when the name contains no ".xls", which also matches ".xlsx" and
                 ' ".xlsm". Such a workbook is first saved into StoragePath, before its name is
                 ' read below.
-                inComInstaled = InStr(ExcelApp.ActiveWorkbook.Name, ".xls")
-                If inComInstaled = 0 Then
+                xlsPosition = InStr(ExcelApp.ActiveWorkbook.Name, ".xls")
+                If xlsPosition = 0 Then
                     ExcelApp.ActiveWorkbook.SaveAs(StoragePath & ExcelApp.ActiveWorkbook.Name, , , , , , Excel.XlSaveAsAccessMode.xlNoChange)
                 End If
 
@@ -86,43 +86,43 @@ Partial Public Class AddinModule
                 WorksheetName = ExcelApp.ActiveSheet.Name
                 LastIdentifierLoc = ExcelApp.ActiveCell.Address
 
-                Dim CTU As UndoActionData
+                Dim CurrentUndoAction As UndoActionData
 
                 ' UndoActions keeps one record per workbook name. Each new action advances
                 ' CurrentActionNumber by one and makes it the last action, so undone actions
                 ' can no longer be redone.
                 If UndoActions.ContainsKey(WorkbookName) Then
 
-                    CTU = CType(UndoActions.Item(WorkbookName), UndoActionData)
+                    CurrentUndoAction = CType(UndoActions.Item(WorkbookName), UndoActionData)
 
-                    CTU.WorkbookName = WorkbookName
-                    CTU.WorksheetName = WorksheetName
-                    CTU.LastIdentifierLoc = LastIdentifierLoc
-                    CTU.TotalActions = CTU.CurrentActionNumber + 1
-                    CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
+                    CurrentUndoAction.WorkbookName = WorkbookName
+                    CurrentUndoAction.WorksheetName = WorksheetName
+                    CurrentUndoAction.LastIdentifierLoc = LastIdentifierLoc
+                    CurrentUndoAction.TotalActions = CurrentUndoAction.CurrentActionNumber + 1
+                    CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
 
-                    UndoActions.Item(WorkbookName) = CTU
+                    UndoActions.Item(WorkbookName) = CurrentUndoAction
 
                 Else
 
-                    CTU = New UndoActionData
+                    CurrentUndoAction = New UndoActionData
 
-                    CTU.WorkbookName = WorkbookName
-                    CTU.WorksheetName = WorksheetName
-                    CTU.LastIdentifierLoc = LastIdentifierLoc
-                    CTU.TotalActions = CTU.TotalActions + 1
-                    CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
+                    CurrentUndoAction.WorkbookName = WorkbookName
+                    CurrentUndoAction.WorksheetName = WorksheetName
+                    CurrentUndoAction.LastIdentifierLoc = LastIdentifierLoc
+                    CurrentUndoAction.TotalActions = CurrentUndoAction.TotalActions + 1
+                    CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
 
-                    UndoActions.Add(WorkbookName, CTU)
+                    UndoActions.Add(WorkbookName, CurrentUndoAction)
 
                 End If
 
                 ' This runs before Master, so it works on the sheet as it stood before this fill,
                 ' under the action number just assigned.
-                SaveUndo(CTU.WorkbookName, CTU.WorksheetName, CTU.CurrentActionNumber, CTU.LastIdentifierLoc)
+                SaveUndo(CurrentUndoAction.WorkbookName, CurrentUndoAction.WorksheetName, CurrentUndoAction.CurrentActionNumber, CurrentUndoAction.LastIdentifierLoc)
 
-                Me.CurrentActionNumber = CTU.CurrentActionNumber
-                Me.LastIdentifierLoc = CTU.LastIdentifierLoc
+                Me.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber
+                Me.LastIdentifierLoc = CurrentUndoAction.LastIdentifierLoc
 
                 ' The result of Master is not used; the buttons are refreshed either way.
                 If Master(ZenvaNixActionType.Normal) = True Then
@@ -131,14 +131,14 @@ Partial Public Class AddinModule
 
                 ' Undo stays visible while there is an earlier action to return to. Redo stays
                 ' visible only while the current number is below TotalActions.
-                If CTU.CurrentActionNumber = 0 Then
+                If CurrentUndoAction.CurrentActionNumber = 0 Then
                     ShowHideUndoButtons(False)
                     ShowHideRedoButtons(False)
                 Else
                     ShowHideUndoButtons(True)
                 End If
 
-                If CTU.CurrentActionNumber = CTU.TotalActions Then
+                If CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.TotalActions Then
                     ShowHideRedoButtons(False)
                 Else
                     ShowHideRedoButtons(True)
@@ -191,7 +191,7 @@ Partial Public Class AddinModule
                 Exit Sub
             End If
 
-            Dim inComInstaled As Integer
+            Dim xlsPosition As Integer
 
             If ExcelApp.ActiveCell Is Nothing Then
                 System.Windows.Forms.MessageBox.Show("The selected cell must contain a valid data index.", "Missing Required Data",
@@ -209,8 +209,8 @@ Partial Public Class AddinModule
 
                 SavingUndo = True
 
-                inComInstaled = InStr(ExcelApp.ActiveWorkbook.Name, ".xls")
-                If inComInstaled = 0 Then
+                xlsPosition = InStr(ExcelApp.ActiveWorkbook.Name, ".xls")
+                If xlsPosition = 0 Then
                     ExcelApp.ActiveWorkbook.SaveAs(StoragePath & ExcelApp.ActiveWorkbook.Name, , , , , , Excel.XlSaveAsAccessMode.xlNoChange)
                 End If
 
@@ -220,44 +220,44 @@ Partial Public Class AddinModule
                 WorksheetName = ExcelApp.ActiveSheet.Name
                 LastIdentifierLoc = ExcelApp.ActiveCell.Address
 
-                Dim CTU As UndoActionData
+                Dim CurrentUndoAction As UndoActionData
 
                 If UndoActions.ContainsKey(WorkbookName) Then
 
-                    CTU = CType(UndoActions.Item(WorkbookName), UndoActionData)
+                    CurrentUndoAction = CType(UndoActions.Item(WorkbookName), UndoActionData)
 
-                    CTU.WorkbookName = WorkbookName
-                    CTU.WorksheetName = WorksheetName
-                    CTU.LastIdentifierLoc = LastIdentifierLoc
-                    CTU.TotalActions = CTU.CurrentActionNumber + 1
-                    CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
+                    CurrentUndoAction.WorkbookName = WorkbookName
+                    CurrentUndoAction.WorksheetName = WorksheetName
+                    CurrentUndoAction.LastIdentifierLoc = LastIdentifierLoc
+                    CurrentUndoAction.TotalActions = CurrentUndoAction.CurrentActionNumber + 1
+                    CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
 
-                    UndoActions.Item(WorkbookName) = CTU
+                    UndoActions.Item(WorkbookName) = CurrentUndoAction
                 Else
-                    CTU = New UndoActionData
+                    CurrentUndoAction = New UndoActionData
 
-                    CTU.WorkbookName = WorkbookName
-                    CTU.WorksheetName = WorksheetName
-                    CTU.LastIdentifierLoc = LastIdentifierLoc
-                    CTU.TotalActions = CTU.TotalActions + 1
-                    CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
+                    CurrentUndoAction.WorkbookName = WorkbookName
+                    CurrentUndoAction.WorksheetName = WorksheetName
+                    CurrentUndoAction.LastIdentifierLoc = LastIdentifierLoc
+                    CurrentUndoAction.TotalActions = CurrentUndoAction.TotalActions + 1
+                    CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
 
-                    UndoActions.Add(WorkbookName, CTU)
+                    UndoActions.Add(WorkbookName, CurrentUndoAction)
                 End If
 
-                SaveUndo(CTU.WorkbookName, CTU.WorksheetName, CTU.CurrentActionNumber, CTU.LastIdentifierLoc)
+                SaveUndo(CurrentUndoAction.WorkbookName, CurrentUndoAction.WorksheetName, CurrentUndoAction.CurrentActionNumber, CurrentUndoAction.LastIdentifierLoc)
 
-                Me.CurrentActionNumber = CTU.CurrentActionNumber
-                Me.LastIdentifierLoc = CTU.LastIdentifierLoc
+                Me.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber
+                Me.LastIdentifierLoc = CurrentUndoAction.LastIdentifierLoc
 
-                If CTU.CurrentActionNumber = 0 Then
+                If CurrentUndoAction.CurrentActionNumber = 0 Then
                     ShowHideUndoButtons(False)
                     ShowHideRedoButtons(False)
                 Else
                     ShowHideUndoButtons(True)
                 End If
 
-                If CTU.CurrentActionNumber = CTU.TotalActions Then
+                If CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.TotalActions Then
                     ShowHideRedoButtons(False)
                 Else
                     ShowHideRedoButtons(True)
@@ -267,17 +267,17 @@ Partial Public Class AddinModule
 
             End If
 
-            Dim indicateStatus As Boolean = False
+            Dim createUndoRecord As Boolean = False
 
-            Using pageController As New frmVerifyAddress(ExcelApp, SessionUsername, SessionPassword)
-                pageController.ShowDialog()
+            Using verifyAddressDialog As New frmVerifyAddress(ExcelApp, SessionUsername, SessionPassword)
+                verifyAddressDialog.ShowDialog()
                 ' CreateUndo from the dialog decides what follows. When it is set, another copy is
                 ' recorded for the state after verification. Otherwise PerformUndo steps back one
                 ' action.
-                indicateStatus = pageController.CreateUndo
+                createUndoRecord = verifyAddressDialog.CreateUndo
             End Using
 
-            If indicateStatus = True Then
+            If createUndoRecord = True Then
                 ' This records the state after verification under the next action number. The Undo
                 ' and Redo buttons are not refreshed here.
                 If Me.UseUndoAndRedoFeature = True Then
@@ -287,32 +287,32 @@ Partial Public Class AddinModule
                     WorksheetName = ExcelApp.ActiveSheet.Name
                     LastIdentifierLoc = ExcelApp.ActiveCell.Address
 
-                    Dim CTU As UndoActionData
+                    Dim CurrentUndoAction As UndoActionData
 
                     If UndoActions.ContainsKey(WorkbookName) Then
 
-                        CTU = CType(UndoActions.Item(WorkbookName), UndoActionData)
+                        CurrentUndoAction = CType(UndoActions.Item(WorkbookName), UndoActionData)
 
-                        CTU.WorkbookName = WorkbookName
-                        CTU.WorksheetName = WorksheetName
-                        CTU.LastIdentifierLoc = LastIdentifierLoc
-                        CTU.TotalActions = CTU.CurrentActionNumber + 1
-                        CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
+                        CurrentUndoAction.WorkbookName = WorkbookName
+                        CurrentUndoAction.WorksheetName = WorksheetName
+                        CurrentUndoAction.LastIdentifierLoc = LastIdentifierLoc
+                        CurrentUndoAction.TotalActions = CurrentUndoAction.CurrentActionNumber + 1
+                        CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
 
-                        UndoActions.Item(WorkbookName) = CTU
+                        UndoActions.Item(WorkbookName) = CurrentUndoAction
                     Else
-                        CTU = New UndoActionData
+                        CurrentUndoAction = New UndoActionData
 
-                        CTU.WorkbookName = WorkbookName
-                        CTU.WorksheetName = WorksheetName
-                        CTU.LastIdentifierLoc = LastIdentifierLoc
-                        CTU.TotalActions = CTU.TotalActions + 1
-                        CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
+                        CurrentUndoAction.WorkbookName = WorkbookName
+                        CurrentUndoAction.WorksheetName = WorksheetName
+                        CurrentUndoAction.LastIdentifierLoc = LastIdentifierLoc
+                        CurrentUndoAction.TotalActions = CurrentUndoAction.TotalActions + 1
+                        CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
 
-                        UndoActions.Item(WorkbookName) = CTU
+                        UndoActions.Item(WorkbookName) = CurrentUndoAction
                     End If
 
-                    SaveUndo(CTU.WorkbookName, CTU.WorksheetName, CTU.CurrentActionNumber, CTU.LastIdentifierLoc)
+                    SaveUndo(CurrentUndoAction.WorkbookName, CurrentUndoAction.WorksheetName, CurrentUndoAction.CurrentActionNumber, CurrentUndoAction.LastIdentifierLoc)
                 End If
             Else
                 ' This also runs when the undo feature is off. Without an undo record for this
@@ -349,22 +349,22 @@ Partial Public Class AddinModule
 
             If UndoActions.ContainsKey(WorkbookName) Then
 
-                Dim CTU As UndoActionData
-                CTU = CType(UndoActions.Item(WorkbookName), UndoActionData)
+                Dim CurrentUndoAction As UndoActionData
+                CurrentUndoAction = CType(UndoActions.Item(WorkbookName), UndoActionData)
 
                 ' Step back first, then restore the copy for the new number. With
                 ' CurrentActionNumber at 3, the count becomes 2 and ApplyUndo restores copy 2.
                 ' Nothing here stops it going below 0; hiding the Undo buttons at 0 is what
                 ' prevents that.
-                CTU.CurrentActionNumber = CTU.CurrentActionNumber - 1
-                UndoActions.Item(WorkbookName) = CTU
+                CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber - 1
+                UndoActions.Item(WorkbookName) = CurrentUndoAction
 
-                ApplyUndo(WorkbookName, CTU.CurrentActionNumber, CTU.LastIdentifierLoc)
+                ApplyUndo(WorkbookName, CurrentUndoAction.CurrentActionNumber, CurrentUndoAction.LastIdentifierLoc)
                 ' After an undo there is always a later action to return to, so Redo is always
                 ' shown.
                 ShowHideRedoButtons(True)
 
-                If CTU.CurrentActionNumber = 0 Then
+                If CurrentUndoAction.CurrentActionNumber = 0 Then
                     ShowHideUndoButtons(False)
                 Else
                     ShowHideUndoButtons(True)
@@ -410,24 +410,24 @@ Partial Public Class AddinModule
 
             If UndoActions.ContainsKey(WorkbookName) Then
 
-                Dim CTU As UndoActionData
-                CTU = CType(UndoActions.Item(WorkbookName), UndoActionData)
+                Dim CurrentUndoAction As UndoActionData
+                CurrentUndoAction = CType(UndoActions.Item(WorkbookName), UndoActionData)
 
                 ' This mirrors undo. With CurrentActionNumber at 2 and TotalActions at 3, the
                 ' count becomes 3, copy 3 is restored and Redo is hidden below. Only the hidden
                 ' button keeps it from passing TotalActions.
-                CTU.CurrentActionNumber = CTU.CurrentActionNumber + 1
-                UndoActions.Item(WorkbookName) = CTU
+                CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.CurrentActionNumber + 1
+                UndoActions.Item(WorkbookName) = CurrentUndoAction
 
-                ApplyUndo(WorkbookName, CTU.CurrentActionNumber, CTU.LastIdentifierLoc)
+                ApplyUndo(WorkbookName, CurrentUndoAction.CurrentActionNumber, CurrentUndoAction.LastIdentifierLoc)
 
-                If CTU.CurrentActionNumber = 0 Then
+                If CurrentUndoAction.CurrentActionNumber = 0 Then
                     ShowHideUndoButtons(False)
                 Else
                     ShowHideUndoButtons(True)
                 End If
 
-                If CTU.CurrentActionNumber = CTU.TotalActions Then
+                If CurrentUndoAction.CurrentActionNumber = CurrentUndoAction.TotalActions Then
                     ShowHideRedoButtons(False)
                 Else
                     ShowHideRedoButtons(True)
@@ -540,15 +540,15 @@ Partial Public Class AddinModule
 
             Dim response As DialogResult
 
-            Using pageController As New frmSettings
-                response = pageController.ShowDialog
+            Using settingsDialog As New frmSettings
+                response = settingsDialog.ShowDialog
 
                 If response = Windows.Forms.DialogResult.OK Then
                     ' The setting is reread from the registry only when the dialog closes with OK.
                     ' Any other result keeps the current value.
                     Me.UseUndoAndRedoFeature = CBool(RegistryHelper.GetValue("UseUndoAndRedoFeature"))
                     ' An update check runs only after OK, and only when the dialog asks for one.
-                    If pageController.CheckForUpdate = True Then MyBase.CheckForUpdates()
+                    If settingsDialog.CheckForUpdate = True Then MyBase.CheckForUpdates()
                 End If
             End Using
 

@@ -55,8 +55,8 @@ Partial Public Class AddinModule
                 ' InStr returns 0 when ".xls" is absent, as for a workbook never saved. Such a
                 ' workbook is first saved into StoragePath so its snapshots have a file name
                 ' to build on.
-                Dim pos As Integer = InStr(ExcelApp.ActiveWorkbook.Name, ".xls")
-                If pos = 0 Then
+                Dim xlsPosition As Integer = InStr(ExcelApp.ActiveWorkbook.Name, ".xls")
+                If xlsPosition = 0 Then
                     ExcelApp.ActiveWorkbook.SaveAs(StoragePath & ExcelApp.ActiveWorkbook.Name)
                 End If
 

@@ -55,7 +55,7 @@ Partial Public Class AddinModule
             ExcelApp.DisplayStatusBar = True
             ExcelApp.StatusBar = "Downloading " + FeedType + " Data.  Please wait....."
 
-            Dim valuedCellArray As Object
+            Dim symbolCell As Object
             Dim symbolList As String
 
             If IndexListStyle = "Columns" Then
@@ -81,20 +81,20 @@ Partial Public Class AddinModule
                     'checks if the math is done vertically or horizontally and iterates through the cells of the top row.
                     With ExcelApp.Workbooks(ActiveWorkbookName).Worksheets(ActiveSheetName)
                         If IndexListStyle = "Columns" Then
-                            valuedCellArray = .Cells(Row_sel + (secondInnerLoopCount - 1), Col_sel)
+                            symbolCell = .Cells(Row_sel + (secondInnerLoopCount - 1), Col_sel)
                             ' Text is the displayed string, so leading zeros shown by a cell's
                             ' number format are kept.
-                            currentSymbolString = UCase(Trim(valuedCellArray.Text))
+                            currentSymbolString = UCase(Trim(symbolCell.Text))
                         Else
-                            valuedCellArray = .Cells(Row_sel, Col_sel + (secondInnerLoopCount - 1))
-                            currentSymbolString = UCase(Trim(valuedCellArray.Text))
+                            symbolCell = .Cells(Row_sel, Col_sel + (secondInnerLoopCount - 1))
+                            currentSymbolString = UCase(Trim(symbolCell.Text))
                         End If
                     End With
 
                     currentBatchList.Add(currentSymbolString)
                 Next
 
-                Dim fam As New ZipData
+                Dim service As New ZipData
                 Dim username = Common.DecryptString(Common.SessionUsername, SystemPassCode)
                 Dim password = Common.DecryptString(Common.SessionPassword, SystemPassCode)
 
@@ -103,11 +103,11 @@ Partial Public Class AddinModule
                 Select Case FeedType
                     'case is JALRARENCanadainaData
                     Case "JALRARENCanadianData"
-                        ReturnData = fam.GetCanadian(username, password, currentBatchList, False)
+                        ReturnData = service.GetCanadian(username, password, currentBatchList, False)
                     Case "JALRARENZip4Data"
-                        ReturnData = fam.GetZip4(username, password, currentBatchList, False)
+                        ReturnData = service.GetZip4(username, password, currentBatchList, False)
                     Case "JALRARENTigerData"
-                        ReturnData = fam.GetTiger(username, password, currentBatchList, False)
+                        ReturnData = service.GetTiger(username, password, currentBatchList, False)
                 End Select
 
                 ' Table 0, row 0 carries the plan usage. It is copied to Common after every batch,

@@ -238,9 +238,9 @@ Public Class Common
 
     Public Shared Function ColumnLetter(ColumnNumber As Integer) As String
         If (ColumnNumber > 26) Then
-            Dim Cells2 As Integer = Int((ColumnNumber - 1) / 26) + 64
-            Dim Cells1 As Integer = ((ColumnNumber - 1) Mod 26) + 65
-            Return Chr(Cells2) & Chr(Cells1)
+            Dim FirstLetterCode As Integer = Int((ColumnNumber - 1) / 26) + 64
+            Dim SecondLetterCode As Integer = ((ColumnNumber - 1) Mod 26) + 65
+            Return Chr(FirstLetterCode) & Chr(SecondLetterCode)
         Else
             Return Chr(ColumnNumber + 64)
         End If

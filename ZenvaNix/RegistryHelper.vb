@@ -108,7 +108,7 @@ Public Class RegistryHelper
 
 
     Public Shared Function GetValue(ByVal RegKey As String) As String
-        Dim Success As String = ""
+        Dim Result As String = ""
         Try
             Dim JALRARENKey As RegistryKey = Registry.CurrentUser.OpenSubKey(ZenvaNixKey, True)
 
@@ -117,14 +117,14 @@ Public Class RegistryHelper
                 JALRARENKey = Registry.CurrentUser.CreateSubKey(ZenvaNixKey, RegistryKeyPermissionCheck.ReadWriteSubTree)
             End If
 
-            Success = CStr(JALRARENKey.GetValue(RegKey, ""))
+            Result = CStr(JALRARENKey.GetValue(RegKey, ""))
             JALRARENKey.Close()
         Catch ex As Exception
             ' Any failure returns the literal "Error", while a missing value returns an empty
             ' string.
-            Success = "Error"
+            Result = "Error"
         End Try
-        Return Success
+        Return Result
     End Function
 
 End Class

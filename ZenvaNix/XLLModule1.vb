@@ -84,7 +84,7 @@ Public Class XLLModule1
             Dim strDataPoints As String = String.Empty
             Dim vData(,) As Object = Nothing
             Dim vDataReturn(,) As Object
-            Dim lArrayLength As Long = 1, lTotal As Long, ix As Long, jx As Long, iErrorNum As Integer = 1, lStringPos As Long
+            Dim lArrayLength As Long = 1, lTotal As Long, ix As Long, jx As Long, iBatchSize As Integer = 1, lNextRow As Long
 
             ' A single cell arrives as a String or Double, not as an array. lArrayLength 0 selects
             ' the single-value path below.
@@ -195,7 +195,7 @@ Public Class XLLModule1
             Else
                 'Handle array of input pointers
                 Try
-                    iErrorNum = 150
+                    iBatchSize = 150
                     ' A range arrives as a two-dimensional Object array. Any other type throws
                     ' here and reaches the outer Catch as a download error.
                     Dim zarray(,) As Object = DirectCast(Num_range, Object(,))
@@ -204,7 +204,7 @@ Public Class XLLModule1
                     ' Batches hold 150 cells each, so lTotal is the number of service round trips.
                     ' For example, 320 cells gives Ceiling(320/150) = 3 batches of 150, 150 and
                     ' 20.
-                    lTotal = Math.Ceiling(CDbl(zarray.Length) / CDbl(iErrorNum))
+                    lTotal = Math.Ceiling(CDbl(zarray.Length) / CDbl(iBatchSize))
                     For ix = 0 To lTotal - 1
                         strDataPoints = String.Empty
 
@@ -214,7 +214,7 @@ Public Class XLLModule1
                             ' Only column 0 is read, and Length counts every cell, so the input
                             ' must be a single column or indexing runs past the last row into the
                             ' Invalid Input Range reply.
-                            For jx = ix * iErrorNum To Math.Min(zarray.Length - 1, ((ix + 1) * iErrorNum) - 1)
+                            For jx = ix * iBatchSize To Math.Min(zarray.Length - 1, ((ix + 1) * iBatchSize) - 1)
                                 ' Each value is followed by a comma, so the string always ends
                                 ' with one. This comma-joined list is what GetDataField is given.
                                 strDataPoints += zarray(jx, 0) & ","
@@ -228,7 +228,7 @@ Public Class XLLModule1
 
                         ' An overrun larger than a whole batch (150) replaces every cell with the
                         ' limit message. A smaller overrun is handled after this batch is placed.
-                        If Total_Used - DataPlan_Limit > iErrorNum Then
+                        If Total_Used - DataPlan_Limit > iBatchSize Then
                             For jx = 0 To zarray.Length - 1
                                 vData(jx, 0) = "Your calculation limit of " & DataPlan_Limit & " has been exceeded."
                             Next
@@ -238,21 +238,21 @@ Public Class XLLModule1
                         'Put results into appropriate place in the output array
                         For jx = 0 To UBound(ZipDataArray) - 1
                             If Field = "Zip5" Then
-                                vDataReturn(ix * iErrorNum + jx, 0) = FormatZip(ZipDataArray(jx))
+                                vDataReturn(ix * iBatchSize + jx, 0) = FormatZip(ZipDataArray(jx))
                             Else
-                                vDataReturn(ix * iErrorNum + jx, 0) = ZipDataArray(jx)
+                                vDataReturn(ix * iBatchSize + jx, 0) = ZipDataArray(jx)
                             End If
                         Next
 
-                        ' After the For loop ends, jx is one past its upper bound. lStringPos is
+                        ' After the For loop ends, jx is one past its upper bound. lNextRow is
                         ' therefore the first output row this batch did not write, and the limit
                         ' message below starts from it.
-                        lStringPos = ix * iErrorNum + jx
+                        lNextRow = ix * iBatchSize + jx
 
                         ' This is checked after placing the batch, because GetDataField has just
                         ' refreshed Total_Used and DataPlan_Limit from the service reply.
                         If Total_Used - DataPlan_Limit > 0 Then
-                            For jx = lStringPos To zarray.Length - 1
+                            For jx = lNextRow To zarray.Length - 1
                                 vData(jx, 0) = "Your calculation limit of " & DataPlan_Limit & " has been exceeded."
                             Next
 
@@ -283,7 +283,7 @@ Public Class XLLModule1
             Dim vAddress(,) As Object = Nothing 'Array containing addresses
             Dim vData(,) As Object = Nothing
             ' Address requests are batched 200 at a time, against 150 for data lookups.
-            Dim lTotal As Long, ix As Long, jx As Long, iErrorNum As Integer = 200, lArraySize As Long
+            Dim lTotal As Long, ix As Long, jx As Long, iBatchSize As Integer = 200, lNextRow As Long
 
             If TypeOf Address_Range Is String Or TypeOf Address_Range Is Double Then
                 strDataPoints = Address_Range
@@ -378,7 +378,7 @@ Public Class XLLModule1
                 If City_Range Is Reflection.Missing.Value And State_range Is Reflection.Missing.Value And Zip_range Is Reflection.Missing.Value And Address2_Range Is Reflection.Missing.Value Then
                     'Do not populate arrays for City_Range, State_range, Zip_range, or Address2_Range
 
-                    lTotal = Math.Ceiling(CDbl(vAddress.Length) / CDbl(iErrorNum))
+                    lTotal = Math.Ceiling(CDbl(vAddress.Length) / CDbl(iBatchSize))
                     For ix = 0 To lTotal - 1
                         'reset | delimited string containing data pointer information
 
@@ -391,7 +391,7 @@ Public Class XLLModule1
                         End If
 
                         'Build | delimited text of data point information
-                        For jx = ix * iErrorNum To Math.Min(vAddress.Length - 1, ((ix + 1) * iErrorNum) - 1)
+                        For jx = ix * iBatchSize To Math.Min(vAddress.Length - 1, ((ix + 1) * iBatchSize) - 1)
                             ' The address is encoded once, before the comma is looked for, so
                             ' the split falls at the same place in the text that is sent.
                             Dim zaddress As String = vAddress(jx, 0)
@@ -430,53 +430,53 @@ Public Class XLLModule1
                                 lines_list.Add(line)
                             End If
                         Next
-                        Dim u As ZenvaNix.DataService.Utilities = New ZenvaNix.DataService.Utilities()
+                        Dim service As ZenvaNix.DataService.Utilities = New ZenvaNix.DataService.Utilities()
                         Dim username As String = DecryptString(SessionUsername, SystemPassCode)
                         Dim password As String = DecryptString(SessionPassword, SystemPassCode)
-                        Dim AddressDataTable As DataSet = u.VerifyAddress(username, password, lines_list, False)
+                        Dim AddressData As DataSet = service.VerifyAddress(username, password, lines_list, False)
 
                         'Only update the DataPlanLimit stuff if the results were not grabbed out of the cache
-                        If Not AddressDataTable.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
-                            DataPlan_Limit = CLng(AddressDataTable.Tables(0).Rows(0)("DataPlanLimit"))
-                            Total_Used = CLng(AddressDataTable.Tables(0).Rows(0)("TotalUsed"))
-                            Total_Remaining = CLng(AddressDataTable.Tables(0).Rows(0)("TotalRemaining"))
-                            Common.IsSubscription = CBool(AddressDataTable.Tables(0).Rows(0)("IsSubscription"))
+                        If Not AddressData.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
+                            DataPlan_Limit = CLng(AddressData.Tables(0).Rows(0)("DataPlanLimit"))
+                            Total_Used = CLng(AddressData.Tables(0).Rows(0)("TotalUsed"))
+                            Total_Remaining = CLng(AddressData.Tables(0).Rows(0)("TotalRemaining"))
+                            Common.IsSubscription = CBool(AddressData.Tables(0).Rows(0)("IsSubscription"))
                         End If
 
                         ' An overrun larger than one batch (200) marks every cell, including those
                         ' filled by earlier batches.
-                        If (Total_Used - DataPlan_Limit) > iErrorNum Then
+                        If (Total_Used - DataPlan_Limit) > iBatchSize Then
                             For jx = 0 To vAddress.Length - 1
                                 vData(jx, 0) = "Your calculation limit of " & DataPlan_Limit & " has been exceeded."
                             Next
                             Return vData
                         End If
 
-                        Dim intDataTableRowCount As Integer
+                        Dim intLastRowIndex As Integer
                         'Put results into appropriate place in the output array
                         If ix = lTotal - 1 Then
-                            intDataTableRowCount = vAddress.Length - 1 - ((lTotal - 1) * iErrorNum)
+                            intLastRowIndex = vAddress.Length - 1 - ((lTotal - 1) * iBatchSize)
                         Else
-                            intDataTableRowCount = iErrorNum - 1
+                            intLastRowIndex = iBatchSize - 1
                         End If
 
-                        For jx = 0 To intDataTableRowCount
+                        For jx = 0 To intLastRowIndex
                             ' Table 1 rows are read by position, so the service must return one
                             ' row per sent line, in the same order.
-                            vData(ix * iErrorNum + jx, 0) = GetAddressField(Field, AddressDataTable.Tables(1).Rows(jx))
-                            If vData(ix * iErrorNum + jx, 0) = "" Then
-                                vData(ix * iErrorNum + jx, 0) = "N/A"
+                            vData(ix * iBatchSize + jx, 0) = GetAddressField(Field, AddressData.Tables(1).Rows(jx))
+                            If vData(ix * iBatchSize + jx, 0) = "" Then
+                                vData(ix * iBatchSize + jx, 0) = "N/A"
                             End If
                         Next
 
-                        ' After the loop, jx is one past intDataTableRowCount, so lArraySize is
+                        ' After the loop, jx is one past intLastRowIndex, so lNextRow is
                         ' the first row not filled by this batch.
-                        lArraySize = ix * iErrorNum + jx
+                        lNextRow = ix * iBatchSize + jx
 
                         ' When nothing remains on the plan, every row after this batch gets the
                         ' limit message. Rows already filled keep their results.
                         If Total_Remaining <= 0 Then
-                            For jx = lArraySize To vAddress.Length - 1
+                            For jx = lNextRow To vAddress.Length - 1
                                 vData(jx, 0) = "Your calculation limit of " & DataPlan_Limit & " has been exceeded."
                             Next
                             Return vData
@@ -599,7 +599,7 @@ Public Class XLLModule1
                         End Try
                     End If
 
-                    lTotal = Math.Ceiling(CDbl(vAddress.Length) / CDbl(iErrorNum))
+                    lTotal = Math.Ceiling(CDbl(vAddress.Length) / CDbl(iBatchSize))
                     For ix = 0 To lTotal - 1
                         'reset | delimited string containing data pointer information
 
@@ -610,7 +610,7 @@ Public Class XLLModule1
                         End If
 
                         'Build | delimited text of data point information
-                        For jx = ix * iErrorNum To Math.Min(vAddress.Length - 1, ((ix + 1) * iErrorNum) - 1)
+                        For jx = ix * iBatchSize To Math.Min(vAddress.Length - 1, ((ix + 1) * iBatchSize) - 1)
                             ' Each line is sent as "address address2;city,state zip|". For
                             ' example: "1 Main St Apt 2;Springfield,IL 62701|".
                             sb.Append(vAddress(jx, 0))
@@ -635,45 +635,45 @@ Public Class XLLModule1
                                 lines_list.Add(line)
                             End If
                         Next
-                        Dim u As ZenvaNix.DataService.Utilities = New ZenvaNix.DataService.Utilities()
+                        Dim service As ZenvaNix.DataService.Utilities = New ZenvaNix.DataService.Utilities()
                         Dim username As String = DecryptString(SessionUsername, SystemPassCode)
                         Dim password As String = DecryptString(SessionPassword, SystemPassCode)
-                        Dim AddressDataTable As DataSet = u.VerifyAddress(username, password, lines_list, False)
+                        Dim AddressData As DataSet = service.VerifyAddress(username, password, lines_list, False)
 
                         'Only update the DataPlanLimit stuff if the results were not grabbed out of the cache
-                        If Not AddressDataTable.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
-                            DataPlan_Limit = CLng(AddressDataTable.Tables(0).Rows(0)("DataPlanLimit"))
-                            Total_Used = CLng(AddressDataTable.Tables(0).Rows(0)("TotalUsed"))
-                            Total_Remaining = CLng(AddressDataTable.Tables(0).Rows(0)("TotalRemaining"))
-                            Common.IsSubscription = CBool(AddressDataTable.Tables(0).Rows(0)("IsSubscription"))
+                        If Not AddressData.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
+                            DataPlan_Limit = CLng(AddressData.Tables(0).Rows(0)("DataPlanLimit"))
+                            Total_Used = CLng(AddressData.Tables(0).Rows(0)("TotalUsed"))
+                            Total_Remaining = CLng(AddressData.Tables(0).Rows(0)("TotalRemaining"))
+                            Common.IsSubscription = CBool(AddressData.Tables(0).Rows(0)("IsSubscription"))
                         End If
 
-                        If (Total_Used - DataPlan_Limit) > iErrorNum Then
+                        If (Total_Used - DataPlan_Limit) > iBatchSize Then
                             For jx = 0 To vAddress.Length - 1
                                 vData(jx, 0) = "Your calculation limit of " & DataPlan_Limit & " has been exceeded."
                             Next
                             Return vData
                         End If
 
-                        Dim intDataTableRowCount As Integer
+                        Dim intLastRowIndex As Integer
                         'Put results into appropriate place in the output array
                         If ix = lTotal - 1 Then
-                            intDataTableRowCount = vAddress.Length - 1 - ((lTotal - 1) * iErrorNum)
+                            intLastRowIndex = vAddress.Length - 1 - ((lTotal - 1) * iBatchSize)
                         Else
-                            intDataTableRowCount = iErrorNum - 1
+                            intLastRowIndex = iBatchSize - 1
                         End If
 
-                        For jx = 0 To intDataTableRowCount
-                            vData(ix * iErrorNum + jx, 0) = GetAddressField(Field, AddressDataTable.Tables(1).Rows(jx))
-                            If vData(ix * iErrorNum + jx, 0) = "" Then
-                                vData(ix * iErrorNum + jx, 0) = "N/A"
+                        For jx = 0 To intLastRowIndex
+                            vData(ix * iBatchSize + jx, 0) = GetAddressField(Field, AddressData.Tables(1).Rows(jx))
+                            If vData(ix * iBatchSize + jx, 0) = "" Then
+                                vData(ix * iBatchSize + jx, 0) = "N/A"
                             End If
                         Next
 
-                        lArraySize = ix * iErrorNum + jx
+                        lNextRow = ix * iBatchSize + jx
 
                         If Total_Remaining <= 0 Then
-                            For jx = lArraySize To vAddress.Length - 1
+                            For jx = lNextRow To vAddress.Length - 1
                                 vData(jx, 0) = "Your calculation limit of " & DataPlan_Limit & " has been exceeded."
                             Next
                             Return vData
@@ -706,7 +706,7 @@ Public Class XLLModule1
             Try
                 Dim matrixList = New List(Of String)
                 Dim fullDataArray As ArrayList = SplitDataPoints(strDataPoints)
-                Dim z As DataSet
+                Dim ReturnData As DataSet
 
                 For Each row As String() In fullDataArray
                     Dim dataPoints As String = String.Join(",", row)
@@ -714,28 +714,28 @@ Public Class XLLModule1
                     Dim ZD As ZenvaNix.DataService.ZipData = New ZenvaNix.DataService.ZipData()
                     Dim username As String = DecryptString(SessionUsername, SystemPassCode)
                     Dim password As String = DecryptString(SessionPassword, SystemPassCode)
-                    ' A FeedType other than these three leaves z unset. The next access then
+                    ' A FeedType other than these three leaves ReturnData unset. The next access then
                     ' throws, and the Catch hands the error on to the worksheet function.
                     Select Case FeedType
                         Case "JALRARENCanadianData"
-                            z = ZD.GetCanadian(username, password, row, False)
+                            ReturnData = ZD.GetCanadian(username, password, row, False)
                         Case "JALRARENZip4Data"
-                            z = ZD.GetZip4(username, password, row, False)
+                            ReturnData = ZD.GetZip4(username, password, row, False)
                         Case "JALRARENTigerData"
-                            z = ZD.GetTiger(username, password, row, False)
+                            ReturnData = ZD.GetTiger(username, password, row, False)
                     End Select
 
                     'Only update the DataPlanLimit stuff if the results were not grabbed out of the cache
-                    If Not z.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
-                        DataPlan_Limit = CLng(z.Tables(0).Rows(0)("DataPlanLimit"))
-                        Total_Used = CLng(z.Tables(0).Rows(0)("TotalUsed"))
-                        Total_Remaining = CLng(z.Tables(0).Rows(0)("TotalRemaining"))
-                        Common.IsSubscription = CBool(z.Tables(0).Rows(0)("IsSubscription"))
+                    If Not ReturnData.Tables(0).Rows(0)("UsageRange") = "CACHED" Then
+                        DataPlan_Limit = CLng(ReturnData.Tables(0).Rows(0)("DataPlanLimit"))
+                        Total_Used = CLng(ReturnData.Tables(0).Rows(0)("TotalUsed"))
+                        Total_Remaining = CLng(ReturnData.Tables(0).Rows(0)("TotalRemaining"))
+                        Common.IsSubscription = CBool(ReturnData.Tables(0).Rows(0)("IsSubscription"))
                     End If
 
-                    For Each r As DataRow In z.Tables(1).Rows
+                    For Each r As DataRow In ReturnData.Tables(1).Rows
                         Dim value As String = ""
-                        For Each c As DataColumn In z.Tables(1).Columns
+                        For Each c As DataColumn In ReturnData.Tables(1).Columns
                             ' Column names are matched without regard to case, and the first match
                             ' wins.
                             If c.ColumnName.ToUpper = strField.ToUpper Then
