@@ -20,7 +20,7 @@ namespace ZenvaNix.DataService.Tests
         }
 
         [Fact]
-        public void D1_GetDataFeeds_GivesTheFeedsFields()
+        public void GetDataFeeds_GivesTheFeedsFields()
         {
             var feeds = new DataFeeds().GetDataFeeds(User, Password);
 
@@ -31,7 +31,7 @@ namespace ZenvaNix.DataService.Tests
         }
 
         [Fact]
-        public void D2_GetAddressFields_GivesTheAddressFields()
+        public void GetAddressFields_GivesTheAddressFields()
         {
             var fields = new DataFeeds().GetAddressFields(User, Password);
 
@@ -39,7 +39,7 @@ namespace ZenvaNix.DataService.Tests
         }
 
         [Fact]
-        public void D3_VerifyAddress_KeepsTheInputOrderAndAnswersCachedPointsWithoutTheService()
+        public void VerifyAddress_KeepsTheInputOrderAndAnswersCachedPointsWithoutTheService()
         {
             var points = new List<string> { "233 S Wacker Dr Ste 9900;Chicago IL 60606", "1 Nowhere Rd;Lost KS 00000", "100 Mount Pleasant Tpke; Randolph NJ 07869", "233 S Wacker Dr Ste 9900;Chicago IL 60606" };
 
@@ -57,7 +57,7 @@ namespace ZenvaNix.DataService.Tests
         }
 
         [Fact]
-        public void D4_ZipData_AnswersEachFeedInTheCallersOrder()
+        public void ZipData_AnswersEachFeedInTheCallersOrder()
         {
             var zipData = new ZipData();
 
@@ -74,7 +74,7 @@ namespace ZenvaNix.DataService.Tests
         }
 
         [Fact]
-        public void D4_ZipData_SendsOnlyUncachedPointsAndCountsThemAgainstThePlan()
+        public void ZipData_SendsOnlyUncachedPointsAndCountsThemAgainstThePlan()
         {
             const string trialUser = "trial@zenvanix.example", trialPassword = "Trial-Pass-2";
             var account = new Account();
@@ -99,7 +99,7 @@ namespace ZenvaNix.DataService.Tests
         }
 
         [Fact]
-        public void D5_Account_ReadsTheRefusedLicenseAndTheUsage()
+        public void Account_ReadsTheRefusedLicenseAndTheUsage()
         {
             var account = new Account();
 
@@ -123,7 +123,7 @@ namespace ZenvaNix.DataService.Tests
         }
 
         [Fact]
-        public void D6_EnumExtensions_ParseListAndName()
+        public void EnumExtensions_ParseListAndName()
         {
             Sample parsed;
             Assert.True(Sample.Second.TryParse("FIRST ONE", out parsed));

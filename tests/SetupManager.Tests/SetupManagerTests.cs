@@ -45,7 +45,7 @@ namespace ZenvaNix.SetupManager.Tests
         }
 
         [Fact]
-        public void S1_NoArgumentAndOpenWelcomeFile_HandTheWelcomeWorkbookToTheShell()
+        public void NoArgumentAndOpenWelcomeFile_HandTheWelcomeWorkbookToTheShell()
         {
             Run();
             Run("OPENWELCOMEFILE");
@@ -53,7 +53,7 @@ namespace ZenvaNix.SetupManager.Tests
         }
 
         [Fact]
-        public void S2_RegisterUdf_StartsTheRegisterScriptOnlyTheFirstTime()
+        public void RegisterUdf_StartsTheRegisterScriptOnlyTheFirstTime()
         {
             Run("REGISTERUDF");
             Assert.Equal("true", ReadValue("RegisterUDF"));
@@ -62,7 +62,7 @@ namespace ZenvaNix.SetupManager.Tests
         }
 
         [Fact]
-        public void S3_FixUdf_RegistersAgainThenOpensTheWelcomeWorkbook()
+        public void FixUdf_RegistersAgainThenOpensTheWelcomeWorkbook()
         {
             Run("REGISTERUDF");
             Run("FIXUDF");
@@ -70,14 +70,14 @@ namespace ZenvaNix.SetupManager.Tests
         }
 
         [Fact]
-        public void S4_UnregisterUdf_StartsTheUnregisterScript()
+        public void UnregisterUdf_StartsTheUnregisterScript()
         {
             Run("UNREGISTERUDF");
             Assert.Equal(new[] { UnregisterScript }, Opened());
         }
 
         [Fact]
-        public void S5_Upgrade_StoresTheUsernameEncryptedAsTheAddinDecryptsIt()
+        public void Upgrade_StoresTheUsernameEncryptedAsTheAddinDecryptsIt()
         {
             Run("UPGRADE");
             Assert.Equal("", ReadValue("Username"));
@@ -88,7 +88,7 @@ namespace ZenvaNix.SetupManager.Tests
         }
 
         [Fact]
-        public void S6_AnyOtherAction_DoesNothing()
+        public void AnyOtherAction_DoesNothing()
         {
             Run("SOMETHINGELSE");
             Assert.Empty(Opened());

@@ -12,7 +12,7 @@ Public Class AddinTests
     End Function
 
     <Fact>
-    Public Sub A1_Load_WritesTheDefaults_ReadsTheStoredSession_AndHidesUndoAndRedo()
+    Public Sub Load_WritesTheDefaults_ReadsTheStoredSession_AndHidesUndoAndRedo()
         StoreCredentials(User, Password)
 
         Assert.Empty(Dialogs.Drive(Sub() Start("ZIP")))
@@ -26,14 +26,14 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub A1_Load_ShowsTheInstructionsWhenTheSettingAsks()
+    Public Sub Load_ShowsTheInstructionsWhenTheSettingAsks()
         RegistryHelper.SetValue("ShowInstructionsAtStartup", "True")
 
         Assert.Equal({"ZenvaNix Instructions"}, Dialogs.Drive(Sub() Start("ZIP")))
     End Sub
 
     <Fact>
-    Public Sub A10_NewWorkbook_HidesUndoAndRedo()
+    Public Sub NewWorkbook_HidesUndoAndRedo()
         Start("ZIP")
         CallPrivate(Addin, "ShowHideUndoButtons", True)
         CallPrivate(Addin, "ShowHideRedoButtons", True)
@@ -46,7 +46,7 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub A6_WebsiteAndHelp_HandTheVendorsPagesToTheShell()
+    Public Sub WebsiteAndHelp_HandTheVendorsPagesToTheShell()
         Start("ZIP")
 
         ' Mono finds no opener to hand an address to, so the start fails and the add-in says so.
@@ -61,7 +61,7 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub A9_Settings_OkSavesThem_RereadsTheUndoFeature_AndChecksForUpdates_CancelKeepsThem()
+    Public Sub Settings_OkSavesThem_RereadsTheUndoFeature_AndChecksForUpdates_CancelKeepsThem()
         Start("ZIP")
 
         Dim shown = Dialogs.Drive(Sub() Host.Perform("rbbSettings"),
@@ -89,7 +89,7 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub A11_Login_ChecksTheEmail_StoresTheCredentialsEncrypted_ThenTheLicenceCheckRefuses()
+    Public Sub Login_ChecksTheEmail_StoresTheCredentialsEncrypted_ThenTheLicenceCheckRefuses()
         Start("ZIP")
 
         Dim shown = Dialogs.Drive(Sub() Host.Perform("rbbLicense"),
@@ -110,7 +110,7 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub A11_Login_Cancelled_StoresNothing()
+    Public Sub Login_Cancelled_StoresNothing()
         Start("ZIP")
 
         Dim shown = Dialogs.Drive(Sub() Host.Perform("cmbtnDataUsage"), Sub(login) Dialogs.Press(login, "Cancel"))
@@ -121,7 +121,7 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub A7_License_ShowsTheRefusedLicence_ThePlanAndTheFeeds_AndLogsOut()
+    Public Sub License_ShowsTheRefusedLicence_ThePlanAndTheFeeds_AndLogsOut()
         Start("ZIP")
         LogIn(User, Password)
         Assert.Empty(Dialogs.Drive(Sub() Host.Perform("cmbtnLicense")))
@@ -147,7 +147,7 @@ Public Class AddinTests
     End Sub
 
     <Fact>
-    Public Sub A8_DataUsage_ShowsThePlanFigures_AndTheRequests()
+    Public Sub DataUsage_ShowsThePlanFigures_AndTheRequests()
         Start("ZIP")
         LogIn(User, Password)
         Assert.Empty(Dialogs.Drive(Sub() Host.Perform("rbtDataUsage")))

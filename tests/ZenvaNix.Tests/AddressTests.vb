@@ -29,7 +29,7 @@ Public Class AddressTests
     End Function
 
     <Fact>
-    Public Sub A3_VerifyAddress_WritesTheChosenFieldsBesideTheAddresses()
+    Public Sub VerifyAddress_WritesTheChosenFieldsBesideTheAddresses()
         Start("ADDRESS", "100 Mount Pleasant Tpke, Randolph NJ 07869", "1 Nowhere Rd, Lost KS 00000", "233 S Wacker Dr Ste 9900, Chicago IL 60606")
         LogIn(User, Password)
         Assert.Empty(Dialogs.Drive(Sub() Host.Perform("cmbtnAddressVerification")))
@@ -44,7 +44,7 @@ Public Class AddressTests
     End Sub
 
     <Fact>
-    Public Sub A3_VerifyAddress_ReadsAddressesSplitOverFourColumns()
+    Public Sub VerifyAddress_ReadsAddressesSplitOverFourColumns()
         Start("STREET" & vbTab & "CITY" & vbTab & "STATE" & vbTab & "ZIP", "1600 Pennsylvania Ave NW" & vbTab & "Washington" & vbTab & "DC" & vbTab & "20500")
         LogIn(User, Password)
 
@@ -54,7 +54,7 @@ Public Class AddressTests
     End Sub
 
     <Fact>
-    Public Sub A3_VerifyAddress_AsksForAnAddressRangeAndAField()
+    Public Sub VerifyAddress_AsksForAnAddressRangeAndAField()
         Start("ADDRESS", "100 Mount Pleasant Tpke, Randolph NJ 07869")
         LogIn(User, Password)
 
@@ -66,7 +66,7 @@ Public Class AddressTests
     End Sub
 
     <Fact>
-    Public Sub A3_VerifyAddress_PastThePlanLimit_TheNextRequestIsStopped()
+    Public Sub VerifyAddress_PastThePlanLimit_TheNextRequestIsStopped()
         Dim rows = {"ADDRESS"}.Concat(Enumerable.Range(1, 21).Select(Function(i) i & " Elm St, Nowhere KS 00000")).ToArray()
         Start(rows)
         LogIn("trial@zenvanix.example", "Trial-Pass-2")
@@ -80,7 +80,7 @@ Public Class AddressTests
     End Sub
 
     <Fact>
-    Public Sub A13_JALRARENAddressVerification_MeetsTheLicenceCheck_OrRefusesAWideRange()
+    Public Sub JALRARENAddressVerification_MeetsTheLicenceCheck_OrRefusesAWideRange()
         Start("ADDRESS" & vbTab & "CITY",
               "100 Mount Pleasant Tpke, Randolph NJ 07869" & vbTab & "Randolph",
               "=JALRARENAddressVerification(""city"",A2)",
@@ -94,7 +94,7 @@ Public Class AddressTests
     End Sub
 
     <Fact>
-    Public Sub A13_GetAddressField_MapsEachFieldToItsResultColumn()
+    Public Sub GetAddressField_MapsEachFieldToItsResultColumn()
         Dim result = New ZenvaNix.DataService.Utilities().VerifyAddress(User, Password, {"233 S Wacker Dr Ste 9900;Chicago IL 60606"}, True)
         Dim row = result.Tables(1).Rows(0)
 

@@ -53,7 +53,7 @@ Public Class DataRequestTests
     End Function
 
     <Fact>
-    Public Sub A2_ZenvaNix_FillsTheColumnsWithHeadingsFormattingAndBorders_AndKeepsTheFields()
+    Public Sub ZenvaNix_FillsTheColumnsWithHeadingsFormattingAndBorders_AndKeepsTheFields()
         Start("ZIP", "07869-4212", "60606-6306", "99999-0000")
         Host.Perform("A2")
 
@@ -91,7 +91,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A5_UndoAndRedo_RestoreTheSheetAroundADataRequest()
+    Public Sub UndoAndRedo_RestoreTheSheetAroundADataRequest()
         Start("ZIP", "07869-4212")
         SetMember(Addin, "UseUndoAndRedoFeature", True)
         Host.Perform("A2")
@@ -134,7 +134,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A2_ZenvaNix_RowsLayout_PutsTheFieldsBelowTheItems()
+    Public Sub ZenvaNix_RowsLayout_PutsTheFieldsBelowTheItems()
         Start("ZIP" & vbTab & "07869-4212" & vbTab & "60606-6306")
         Host.Perform("B1")
 
@@ -150,7 +150,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A2_ZenvaNix_PlacesTheDataPastExistingData_UnlessOverwriteIsChosen()
+    Public Sub ZenvaNix_PlacesTheDataPastExistingData_UnlessOverwriteIsChosen()
         Start("ZIP", "07869-4212" & vbTab & "keep me", "60606-6306")
         Host.Perform("A2")
 
@@ -170,7 +170,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A2_ZenvaNix_SendsBatchesOf150_AndMarksWhatIsPastThePlanLimit()
+    Public Sub ZenvaNix_SendsBatchesOf150_AndMarksWhatIsPastThePlanLimit()
         Dim rows = {"ZIP"}.Concat(Enumerable.Range(1, 330).Select(Function(i) "Z" & i.ToString("0000"))).ToArray()
         Start(rows)
         Host.Perform("A2")
@@ -189,7 +189,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A2_ZenvaNix_Cancelled_LeavesTheSheet()
+    Public Sub ZenvaNix_Cancelled_LeavesTheSheet()
         Start("ZIP", "07869-4212")
         Host.Perform("A2")
 
@@ -200,7 +200,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A2_ZenvaNix_AsksForAValidAddressAndAField()
+    Public Sub ZenvaNix_AsksForAValidAddressAndAField()
         Start("ZIP", "07869-4212")
         Host.Perform("A2")
 
@@ -216,7 +216,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A4_InsertZenvaNixData_WritesTheFormula_WhichMeetsTheLicenceCheck()
+    Public Sub InsertZenvaNixData_WritesTheFormula_WhichMeetsTheLicenceCheck()
         Start("ZIP", "07869-4212")
         LogIn(User, Password)
         Host.Perform("B2")
@@ -244,7 +244,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A12_JALRARENData_MeetsTheLicenceCheck_FromTheStart()
+    Public Sub JALRARENData_MeetsTheLicenceCheck_FromTheStart()
         Start("ZIP", "07869-4212", "=JALRARENData(""JALRARENZip4Data"",""Street Name"",A2)")
         Assert.Equal("Your account credentials could not be loaded.", Host.Finish(Book)(2))
 
@@ -254,7 +254,7 @@ Public Class DataRequestTests
     End Sub
 
     <Fact>
-    Public Sub A12_JALRARENData_BehindTheCheck_MapsTheFieldAndFetchesSinglePointsAndRanges()
+    Public Sub JALRARENData_BehindTheCheck_MapsTheFieldAndFetchesSinglePointsAndRanges()
         Start("ZIP")
         LogIn(User, Password)
 

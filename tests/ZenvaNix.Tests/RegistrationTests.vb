@@ -12,7 +12,7 @@ Public Class RegistrationTests
     End Function
 
     <Fact>
-    Public Sub A14_FirstRun_RegistersADemoAccount_StartsExcel_ThenTheRefusedCheckAsksAgain()
+    Public Sub FirstRun_RegistersADemoAccount_StartsExcel_ThenTheRefusedCheckAsksAgain()
         ' The start of Excel reaches the stand-in stubs/Excel.exe, which records the path it was started under.
         Dim stubs = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "stubs"))
         Dim log = Path.GetTempFileName()
@@ -48,7 +48,7 @@ Public Class RegistrationTests
     End Sub
 
     <Fact>
-    Public Sub A14_Registration_AsksForNamesAndAValidEmail()
+    Public Sub Registration_AsksForNamesAndAValidEmail()
         Start("ZIP")
         Using registration As New frmRegistration(False)
             Dim shown = Dialogs.Drive(Sub() registration.ShowDialog(),
@@ -63,7 +63,7 @@ Public Class RegistrationTests
     End Sub
 
     <Fact>
-    Public Sub A15_SubmitDemoRequest_IsAccepted_ThenRefusedForTheSameEmail()
+    Public Sub SubmitDemoRequest_IsAccepted_ThenRefusedForTheSameEmail()
         Dim password As String = Nothing, custID As Integer, response As Boolean, reasonID As Short, reason As String = Nothing
 
         Data.SubmitDemoRequest("Kim", "Ode", "Ode Co", "kim@ode.example", password, custID, response, reasonID, reason)
@@ -79,7 +79,7 @@ Public Class RegistrationTests
     End Sub
 
     <Fact>
-    Public Sub A15_RemailActivationAndLicenseDetails_AnswerForTheStoredCustomer()
+    Public Sub RemailActivationAndLicenseDetails_AnswerForTheStoredCustomer()
         Start("ZIP")
         Dim notRegistered = Data.RemailActivation()
         Assert.Equal("Not Registered", notRegistered.Reason)
