@@ -218,8 +218,7 @@ Partial Public Class AddinModule
 			'   Parse out user cell reference
 			'''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 			ActiveCellAddress = UCase(Trim(_LastRequest.LastIdentifierLoc))
-			Dim xAddress As Object = ExcelApp
-			RefAddress = Common.RefAddress_chk(xAddress, ActiveCellAddress)
+			RefAddress = Common.RefAddress_chk(ExcelApp, ActiveCellAddress)
 			Dim StartRng As Object
 			StartRng = ExcelApp.Range(RefAddress)
 			Row_sel = StartRng.row

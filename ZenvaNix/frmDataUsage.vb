@@ -62,13 +62,13 @@ Public Class frmDataUsage
             ' Runs after the fetch, so it uses the refreshed subscription flag and usage range; a
             ' trial period takes precedence over a subscription.
             If IsTrialPeriod Then
-                lblInformation.Text = String.Format("Below are your data request statistics for your demo period.")
+                lblInformation.Text = "Below are your data request statistics for your demo period."
                 lblLimit.Text = "Demo Limit"
             ElseIf IsSubscription Then
                 lblInformation.Text = String.Format("Below are your data request statistics for {0}", Usage_Range)
                 lblLimit.Text = "Monthly Limit"
             Else
-                lblInformation.Text = String.Format("Below are your current data request statistics.")
+                lblInformation.Text = "Below are your current data request statistics."
                 lblLimit.Text = "Plan Limit"
             End If
         Catch ex As Exception
