@@ -80,7 +80,7 @@ Partial Public Class AddinModule
 			Dim Col_selLetter2 As String
 			Dim Col_selLetter3 As String
 			Dim Col_sel_Letter As String
-			Dim Col_selend_Letter As String
+			Dim Col_selEnd As String
 			Dim CursorLetter2 As String
 
 			''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
@@ -188,7 +188,7 @@ Partial Public Class AddinModule
 					Dim RegStr As String = FieldDisplayNames & "|" & FieldNames & "|" & FieldIDs
 					' Stored per feed type as display names, names and IDs joined by "|". Each
 					' part is a comma list in the same field order.
-					RegistryHelper.SetValue(CDXS.FeedType, Common.EncryptString(RegStr, "ENCRYPTION_KEY_PLACEHOLDER"))
+					RegistryHelper.SetValue(CDXS.FeedType, Common.EncryptString(RegStr, frmZenvaNix.LastFieldsKey))
 
 				End If
 
@@ -399,7 +399,7 @@ skiprowdown:
 			Dim HeadingOverwrite As Boolean = False
 
 			For JALRARENRow As Integer = StartRow To EndRow
-				For FieldCount As Integer = StartCol To EndCol
+				For FieldColumn As Integer = StartCol To EndCol
 					' A heading row of 0 means the first symbol is in row 1. Headings are turned
 					' off and the block, with the loop variable, starts at row 1 so the cell reads
 					' below stay on the sheet.
@@ -414,19 +414,19 @@ skiprowdown:
 					' rows.
 					If HeadingOverwrite Then
 					Else
-						If FieldCount = 0 Then
+						If FieldColumn = 0 Then
 							HeadingOverwrite = True
 							MsgBox("Headings will not be shown since you have a data reference in the first column of the spreadsheet!", MsgBoxStyle.Exclamation, "Headings Will Not Fit")
-							FieldCount = 1
+							FieldColumn = 1
 							StartCol = 1
 							_LastRequest.ShowHeadings = False
 						End If
 					End If
 
-					If FieldCount <> 0 Then
+					If FieldColumn <> 0 Then
 						' The first merged cell found unmerges the whole block and ends the check.
 						' The GoTo leaves both loops at once.
-						If ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Cells(JALRARENRow, FieldCount).MergeCells = True Then
+						If ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Cells(JALRARENRow, FieldColumn).MergeCells = True Then
 							Col_selLetter1 = Common.ColumnLetter(StartCol)
 							Col_selLetter2 = Common.ColumnLetter(EndCol)
 							ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Range(Col_selLetter1 & StartRow & ":" & Col_selLetter2 & EndRow).MergeCells = False
@@ -607,8 +607,8 @@ no_problem:
 							' Each field row is formatted across the symbol columns, Col_sel to
 							' Col_sel + MacroRunNumber - 1.
 							Col_sel_Letter = Common.ColumnLetter(Col_sel)
-							Col_selend_Letter = Col_sel + MacroRunNumber - 1
-							CursorLetter2 = Common.ColumnLetter(Col_selend_Letter)
+							Col_selEnd = Col_sel + MacroRunNumber - 1
+							CursorLetter2 = Common.ColumnLetter(Col_selEnd)
 							With ExcelApp.Workbooks.Item(SheetName).Worksheets.Item(SheetNbr).Range(Col_sel_Letter & Row_Data2 & ":" & CursorLetter2 & Row_Data2).Font
 								.FontStyle = "Regular"
 								.Size = 8

@@ -195,20 +195,20 @@ Public Class Common
         End Try
     End Function
 
-    Public Shared Function FormatZip(ByVal ZipCode1 As String) As String
+    Public Shared Function FormatZip(ByVal ZipCode As String) As String
 
-        If ZipCode1 = "N/A" Then Return ZipCode1
+        If ZipCode = "N/A" Then Return ZipCode
 
         Dim dash_pos As Long
 
-        dash_pos = InStr(ZipCode1, "-")
+        dash_pos = InStr(ZipCode, "-")
         If dash_pos > 0 Then
-            ZipCode1 = Left(ZipCode1, CInt((dash_pos - 1)))
+            ZipCode = Left(ZipCode, CInt((dash_pos - 1)))
         End If
 
         'Returns up to the 5th digit of the zip code
-        ZipCode1 = Left(ZipCode1, 5)
-        Return Left("00000", 5 - Len(ZipCode1)) & ZipCode1
+        ZipCode = Left(ZipCode, 5)
+        Return Left("00000", 5 - Len(ZipCode)) & ZipCode
 
     End Function
 
@@ -220,18 +220,18 @@ Public Class Common
         End If
     End Function
 
-    Public Shared Function RefAddress_chk(ByRef objApp As Object, RefEdit1 As String) As String
+    Public Shared Function RefAddress_chk(ByRef objApp As Object, CellReference As String) As String
         Dim output As String = ""
 
-        If Mid(RefEdit1, 1, 1) = "R" Then
-            If Mid(RefEdit1, 3, 1) = "C" Or Mid(RefEdit1, 4, 1) = "C" Or Mid(RefEdit1, 5, 1) = "C" Or Mid(RefEdit1, 6, 1) = "C" Or Mid(RefEdit1, 7, 1) = "C" Or Mid(RefEdit1, 8, 1) = "C" Or Mid(RefEdit1, 9, 1) = "C" Or Mid(RefEdit1, 10, 1) = "C" Then
-                output = objApp.ConvertFormula(Formula:=RefEdit1, fromReferenceStyle:=2, toReferenceStyle:=1)
+        If Mid(CellReference, 1, 1) = "R" Then
+            If Mid(CellReference, 3, 1) = "C" Or Mid(CellReference, 4, 1) = "C" Or Mid(CellReference, 5, 1) = "C" Or Mid(CellReference, 6, 1) = "C" Or Mid(CellReference, 7, 1) = "C" Or Mid(CellReference, 8, 1) = "C" Or Mid(CellReference, 9, 1) = "C" Or Mid(CellReference, 10, 1) = "C" Then
+                output = objApp.ConvertFormula(Formula:=CellReference, fromReferenceStyle:=2, toReferenceStyle:=1)
                 output = CStr(objApp.Range(output).Address)
             Else
-                output = CStr(objApp.Range(RefEdit1).Address)
+                output = CStr(objApp.Range(CellReference).Address)
             End If
         Else
-            output = CStr(objApp.Range(RefEdit1).Address)
+            output = CStr(objApp.Range(CellReference).Address)
         End If
         Return output
     End Function

@@ -7,7 +7,7 @@ Public Class frmZenvaNix
     ''' <summary>
     ''' Key of the last-used fields that Master stores per feed in the registry.
     ''' </summary>
-    Private Const LastFieldsKey As String = "ENCRYPTION_KEY_PLACEHOLDER"
+    Friend Const LastFieldsKey As String = "ENCRYPTION_KEY_PLACEHOLDER"
 
     Public FeedType As String
     Public FirstSymbolLocation As String
